@@ -30,6 +30,7 @@ Partial Public Class Form1
         Dim D4 As Byte
         Dim Ash2, Ash3, Ash4, Ash5 As Byte
         Dim Ash7(12) As Integer
+        Dim Pi(12) As Double
         ' n numbers the surface points from 0 upward. The same value indexes PX, PY and PZ and is
         ' stored in LxNo, LyNo, LzNo and PoNo.
         n = 0

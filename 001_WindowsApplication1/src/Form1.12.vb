@@ -12,6 +12,13 @@ Partial Public Class Form1
     Private FCoL() As Long
     Private Q(,) As Double
     Private PoNo(,,) As Double
+    Private PoPX(,,) As Double
+    Private PoPY(,,) As Double
+    Private PoPZ(,,) As Double
+    Private delta(,) As Double
+    Private deltaMax() As Long
+    Private mMax() As Long
+    Private Nmax As Long
     Private PPN As Long
     Private CLF(,) As Long
     Private CoDf As Double

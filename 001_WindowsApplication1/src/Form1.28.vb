@@ -6,6 +6,8 @@ Partial Public Class Form1
     Dim φc As Double
     Dim bx, by, bz As Double
     Dim cx, cy, cz As Double
+    Dim ax, ay, az As Double
+    Dim LightT, Rc As Double
 
     Private Sub ZSokumenZ()
 

@@ -65,5 +65,34 @@ Partial Class Form1
     Friend WithEvents DEMOPCk As System.Windows.Forms.RadioButton
     Friend WithEvents Grid3DOPCk As System.Windows.Forms.RadioButton
     Friend WithEvents DEMCk As System.Windows.Forms.CheckBox
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents Button15 As System.Windows.Forms.Button
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents DEMFileNameL As System.Windows.Forms.Label
+    Friend WithEvents Xmax2L As System.Windows.Forms.Label
+    Friend WithEvents Ymin2L As System.Windows.Forms.Label
+    Friend WithEvents Ymax2L As System.Windows.Forms.Label
+    Friend WithEvents Zmin2L As System.Windows.Forms.Label
+    Friend WithEvents Zmax2L As System.Windows.Forms.Label
+    Friend WithEvents Nx2L As System.Windows.Forms.Label
+    Friend WithEvents Ny2L As System.Windows.Forms.Label
+    Friend WithEvents Nz2L As System.Windows.Forms.Label
+    Friend WithEvents Dx2L As System.Windows.Forms.Label
+    Friend WithEvents Dy2L As System.Windows.Forms.Label
+    Friend WithEvents Dz2L As System.Windows.Forms.Label
 
 End Class

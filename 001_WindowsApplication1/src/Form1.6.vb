@@ -13,6 +13,37 @@ Partial Public Class Form1
     Dim WXF As Double
     Dim WYF As Double
     Dim WZF As Double
+    Dim WXXY As Double
+    Dim WXYZ As Double
+    Dim WXXZ As Double
+    Dim WXXX As Double
+    Dim WXYY As Double
+    Dim WXZZ As Double
+    Dim WYYZ As Double
+    Dim WYYY As Double
+    Dim WYZZ As Double
+    Dim WZZZ As Double
+    Dim WXXYY As Double
+    Dim WXYYZ As Double
+    Dim WXXYZ As Double
+    Dim WXXXY As Double
+    Dim WXYYY As Double
+    Dim WXYZZ As Double
+    Dim WYYZZ As Double
+    Dim WYYYZ As Double
+    Dim WYZZZ As Double
+    Dim WXXZZ As Double
+    Dim WXXXZ As Double
+    Dim WXZZZ As Double
+    Dim WXXXX As Double
+    Dim WYYYY As Double
+    Dim WZZZZ As Double
+    Dim WXYF As Double
+    Dim WYZF As Double
+    Dim WXZF As Double
+    Dim WXXF As Double
+    Dim WYYF As Double
+    Dim WZZF As Double
     Dim Xm As Double
     Dim Ym As Double
     Dim Zm As Double

@@ -14,7 +14,6 @@ Partial Public Class Form1
     Dim DD(12) As Double
     Dim θ(12) As Double
     Dim Pn(12) As Double
-    Dim Pi(12) As Double
     Dim Pj(12) As Double
     Dim Pk(12) As Double
     ''' <summary>

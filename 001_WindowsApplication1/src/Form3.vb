@@ -1,0 +1,2 @@
+Public Class Form3
+End Class
