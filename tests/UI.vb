@@ -9,7 +9,7 @@ Imports System.Threading
 ''' modal dialogs that Mono's WinForms shows as forms.
 ''' </summary>
 Friend Module UI
-    ''' <summary>The dialogs answered so far: caption and message of each.</summary>
+    ''' <summary>The message and input boxes answered so far: caption and message of each.</summary>
     Friend Seen As New List(Of String)
 
     Friend Sub OnSta(body As Action, Optional seconds As Integer = 240)
@@ -17,6 +17,10 @@ Friend Module UI
         Dim th As New Thread(Sub()
                                  Try
                                      Seen.Clear()
+                                     Pending.Clear()
+                                     Dim timer As New System.Windows.Forms.Timer With {.Interval = 200}
+                                     AddHandler timer.Tick, Sub() AnswerDialogs()
+                                     timer.Start()
                                      body()
                                  Catch ex As Exception
                                      err = ex
@@ -59,32 +63,32 @@ Friend Module UI
     ''' caption ("OK", "Cancel", "Yes", "No") for a message box, "text|OK" for an input box.
     ''' </summary>
     Friend Sub Answer(ParamArray replies() As String)
-        Dim queue As New Queue(Of String)(replies)
-        Dim timer As New System.Windows.Forms.Timer With {.Interval = 200}
-        AddHandler timer.Tick,
-            Sub()
-                For Each f In Application.OpenForms.Cast(Of Form).ToList()
-                    If Not f.Visible OrElse f.IsDisposed OrElse f.GetType().Assembly Is GetType(Global.WindowsApplication1.Form1).Assembly Then Continue For
-                    If queue.Count = 0 Then timer.Stop() : Exit Sub
-                    Dim reply = queue.Dequeue()
-                    Dim message = TryCast(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), String)
-                    Seen.Add(f.Text & ":" & If(message, ""))
-                    Dim all = Controls(f).ToList()
-                    Dim nameLabel = all.OfType(Of Label).FirstOrDefault(Function(l) l.Text.StartsWith("File name"))
-                    If nameLabel IsNot Nothing Then
-                        Dim box = all.OfType(Of ComboBox).Where(Function(x) x.Parent Is nameLabel.Parent).OrderBy(Function(x) Math.Abs(x.Top - nameLabel.Top)).First()
-                        box.Text = reply
-                        Click(all, If(f.Text.StartsWith("Save"), "Save", "Open"))
-                    ElseIf reply.Contains("|") Then
-                        all.OfType(Of TextBox).First().Text = reply.Split("|"c)(0)
-                        Click(all, reply.Split("|"c)(1))
-                    Else
-                        Click(all, reply)
-                    End If
-                    Exit Sub
-                Next
-            End Sub
-        timer.Start()
+        Pending = New Queue(Of String)(replies)
+    End Sub
+
+    Private Pending As New Queue(Of String)
+
+    Private Sub AnswerDialogs()
+        For Each f In Application.OpenForms.Cast(Of Form).ToList()
+            If Not f.Visible OrElse f.IsDisposed OrElse f.GetType().Assembly Is GetType(Global.WindowsApplication1.Form1).Assembly Then Continue For
+            If Pending.Count = 0 Then Exit Sub
+            Dim reply = Pending.Dequeue()
+            Dim message = TryCast(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), String)
+            Dim all = Controls(f).ToList()
+            Dim nameLabel = all.OfType(Of Label).FirstOrDefault(Function(l) l.Text.StartsWith("File name"))
+            If nameLabel Is Nothing Then Seen.Add(f.Text & ":" & If(message, ""))
+            If nameLabel IsNot Nothing Then
+                Dim box = all.OfType(Of ComboBox).Where(Function(x) x.Parent Is nameLabel.Parent).OrderBy(Function(x) Math.Abs(x.Top - nameLabel.Top)).First()
+                box.Text = reply
+                Click(all, If(f.Text.StartsWith("Save"), "Save", "Open"))
+            ElseIf reply.Contains("|") Then
+                all.OfType(Of TextBox).First().Text = reply.Split("|"c)(0)
+                Click(all, reply.Split("|"c)(1))
+            Else
+                Click(all, reply)
+            End If
+            Exit Sub
+        Next
     End Sub
 
     Private Sub Click(all As IEnumerable(Of Control), caption As String)
@@ -106,4 +110,65 @@ Friend Module UI
         Directory.CreateDirectory(d)
         Return d
     End Function
+
+    ''' <summary>Twenty measuring points with whole coordinates in the 0..10 cube.</summary>
+    Friend ReadOnly Spots As Integer()() = MakeSpots()
+
+    Private Function MakeSpots() As Integer()()
+        Dim rnd As New Random(5)
+        Return Enumerable.Range(1, 20).Select(Function(q) {rnd.Next(0, 11), rnd.Next(0, 11), rnd.Next(0, 11)}).ToArray()
+    End Function
+
+    Friend Function Linear(x As Double, y As Double, z As Double) As Double
+        Return x + 2 * y + 3 * z + 1
+    End Function
+
+    Friend Function Quadratic(x As Double, y As Double, z As Double) As Double
+        Return x * x + y * z + x
+    End Function
+
+    ''' <summary>Writes the points with the field's values as a measurement file, ended by a 0 id.</summary>
+    Friend Function Points(field As Func(Of Double, Double, Double, Double), Optional spotList As Integer()() = Nothing) As String
+        Dim file = Path.Combine(Folder(), "points.csv")
+        Dim lines = (If(spotList, Spots)).Select(Function(p, q) $"{q + 1},{p(0)},{p(1)},{p(2)},{field(p(0), p(1), p(2))}").ToList()
+        lines.Add("0,0,0,0,0")
+        IO.File.WriteAllLines(file, lines)
+        Return file
+    End Function
+
+    ''' <summary>Loads a measurement file with 「測定データ」 and sets the 0..10 cube with n nodes an axis.</summary>
+    Friend Sub Load(f As Global.WindowsApplication1.Form1, file As String, Optional n As Integer = 3)
+        Answer(file)
+        Press(f.Button1)
+        f.XminT.Text = "0" : f.YminT.Text = "0" : f.ZminT.Text = "0"
+        f.XmaxT.Text = "10" : f.YmaxT.Text = "10" : f.ZmaxT.Text = "10"
+        f.NxT.Text = n.ToString() : f.NyT.Text = n.ToString() : f.NzT.Text = n.ToString()
+    End Sub
+
+    ''' <summary>Writes the grid with 「格子データ出力」 and returns the numbers of the .grd file.</summary>
+    Friend Function Export(f As Global.WindowsApplication1.Form1) As Double()
+        Dim file = Path.Combine(Folder(), "grid.grd")
+        Answer(file)
+        Press(f.Button5)
+        Return Numbers(file)
+    End Function
+
+    Friend Function Numbers(file As String) As Double()
+        Return IO.File.ReadAllText(file).Split({" "c, ","c, vbCr(0), vbLf(0)}, StringSplitOptions.RemoveEmptyEntries).
+            Select(Function(t) Double.Parse(t, Globalization.CultureInfo.InvariantCulture)).ToArray()
+    End Function
+
+    ''' <summary>Checks grid values (k fastest, then j, then i) against a field on the 0..10 cube.</summary>
+    Friend Sub AssertGrid(grid As Double(), n As Integer, field As Func(Of Double, Double, Double, Double), Optional tolerance As Double = 0.000001)
+        Dim d = 10 / (n - 1), q = 9
+        Assert.Equal({n, n, n, 0, 0, 0, d, d, d}.Select(Function(v) Math.Round(v, 6)), grid.Take(9).Select(Function(v) Math.Round(v, 6)).ToArray())
+        For i = 0 To n - 1
+            For j = 0 To n - 1
+                For k = 0 To n - 1
+                    Assert.InRange(grid(q), field(i * d, j * d, k * d) - tolerance, field(i * d, j * d, k * d) + tolerance)
+                    q += 1
+                Next
+            Next
+        Next
+    End Sub
 End Module

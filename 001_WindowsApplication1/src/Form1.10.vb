@@ -95,7 +95,7 @@ Partial Public Class Form1
         Next ii
     End Sub
 
-    Private Sub Button5_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Button5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button5.Click
         SaveFileDialog1.InitialDirectory = ""
         SaveFileDialog1.Filter = "grdファイル(*.grd)|*.grd|全てのファイル|*.*"
         SaveFileDialog1.FilterIndex = 1

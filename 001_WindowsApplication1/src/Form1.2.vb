@@ -56,7 +56,7 @@ Partial Public Class Form1
     Friend WithEvents DataL As System.Windows.Forms.Label
     Friend WithEvents Xmin2L As System.Windows.Forms.Label
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim X99 As Double
         OpenFileDialog1.InitialDirectory = ""      'はじめにフォルダ名を設定する
         OpenFileDialog1.FileName = ""              'ファイル名を設定する
@@ -199,39 +199,39 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub XminT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub XminT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles XminT.TextChanged
         Call TextOK()
     End Sub
 
-    Private Sub YminT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub YminT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles YminT.TextChanged
         Call TextOK()
     End Sub
 
-    Private Sub ZminT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ZminT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ZminT.TextChanged
         Call TextOK()
     End Sub
 
-    Private Sub XmaxT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub XmaxT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles XmaxT.TextChanged
         Call TextOK()
     End Sub
 
-    Private Sub YmaxT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub YmaxT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles YmaxT.TextChanged
         Call TextOK()
     End Sub
 
-    Private Sub ZmaxT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ZmaxT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ZmaxT.TextChanged
         Call TextOK()
     End Sub
 
-    Private Sub NxT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NxT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NxT.TextChanged
         Call TextOK()
     End Sub
 
-    Private Sub NyT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NyT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NyT.TextChanged
         Call TextOK()
     End Sub
 
-    Private Sub NzT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NzT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NzT.TextChanged
         Call TextOK()
     End Sub
 

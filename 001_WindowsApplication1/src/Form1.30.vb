@@ -58,7 +58,7 @@ Partial Public Class Form1
         Next i
     End Sub
 
-    Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged
         Select Case CheckBox1.Checked
             Case True
                 αT.Text = 0
@@ -66,7 +66,7 @@ Partial Public Class Form1
                 αT.Enabled = False
                 sT.Enabled = False
 
-            Case Not (CheckBox1.Checked)
+            Case False
                 αT.Text = 0
                 sT.Text = 4
                 αT.Enabled = True

@@ -8,7 +8,7 @@ Partial Public Class Form1
     ''' Returns the input screen to its no-data state: labels show placeholders, range and grid
     ''' inputs are cleared and disabled, and output buttons stay off until data is loaded.
     ''' </summary>
-    Private Sub Button15_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Button15_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button15.Click
         DEMCk.Enabled = False
         DEMOPCk.Checked = False
         Grid3DOPCk.Checked = True
@@ -154,14 +154,14 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub WNck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub WNck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WNck.CheckedChanged
         If WNck.Checked = True Then
             ComboBox1.Visible = True
         End If
     End Sub
 
 
-    Private Sub WAck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub WAck_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WAck.CheckedChanged
         If WAck.Checked = True Then
             ComboBox1.Visible = False
         End If

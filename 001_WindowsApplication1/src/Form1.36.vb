@@ -144,7 +144,7 @@ Partial Public Class Form1
         ReDim AMU(nn)
         ReDim ALM(nn)
         ' The ends are set to 0 here because SM(1) and SM(nn) hold prescribed edge values, not
-        ' difference estimates.
+        ' difference estimates. Each end row then reads 2 * S = SM, so the values are doubled.
         AMU1 = 0
         ALMN = 0
 
@@ -152,8 +152,8 @@ Partial Public Class Form1
             For i = 1 To Nx1
                 ' The edge values from the x pass are read before the writes below overwrite every
                 ' Fxy(i, j, k). Swapping these two passes would lose the end conditions.
-                SM(1) = Fxy(i, 1, k)
-                SM(nn) = Fxy(i, nn, k)
+                SM(1) = 2 * Fxy(i, 1, k)
+                SM(nn) = 2 * Fxy(i, nn, k)
                 For j = 2 To nn - 1
                     ' The interior of Fxy comes from differentiating Fx along y, so Fx must be
                     ' complete over the whole grid first.
@@ -209,8 +209,8 @@ Partial Public Class Form1
             For j = 1 To Ny1
                 ' These end values must come from the edge pass above. The writes below replace
                 ' every Fyz element, including these ends.
-                SM(1) = Fyz(i, j, 1)
-                SM(nn) = Fyz(i, j, nn)
+                SM(1) = 2 * Fyz(i, j, 1)
+                SM(nn) = 2 * Fyz(i, j, nn)
                 For k = 2 To nn - 1
                     SM(k) = 3 / (2 * Dz1) * (Fy(i, j, k + 1) - Fy(i, j, k - 1))
                 Next k
@@ -263,8 +263,8 @@ Partial Public Class Form1
         For j = 1 To Ny1
             For k = 1 To Nz1
                 ' The x pass reads the two Fxz edge planes before it rewrites all of Fxz.
-                SM(1) = Fxz(1, j, k)
-                SM(nn) = Fxz(nn, j, k)
+                SM(1) = 2 * Fxz(1, j, k)
+                SM(nn) = 2 * Fxz(nn, j, k)
                 For i = 2 To nn - 1
                     SM(i) = 3 / (2 * Dx1) * (Fz(i + 1, j, k) - Fz(i - 1, j, k))
                 Next i
@@ -326,8 +326,8 @@ Partial Public Class Form1
             For i = 1 To Nx1
                 ' The ends at j = 1 and j = Ny1 come from the edge stage. Interior points use Fxz
                 ' differentiated along y.
-                SM(1) = Fxyz(i, 1, k)
-                SM(nn) = Fxyz(i, nn, k)
+                SM(1) = 2 * Fxyz(i, 1, k)
+                SM(nn) = 2 * Fxyz(i, nn, k)
                 For j = 2 To nn - 1
                     SM(j) = 3 / (2 * Dy1) * (Fxz(i, j + 1, k) - Fxz(i, j - 1, k))
                 Next j
@@ -353,8 +353,8 @@ Partial Public Class Form1
             For j = 1 To Ny1
                 ' This last pass writes every Fxyz element. Its k-end planes come from the face
                 ' stage.
-                SM(1) = Fxyz(i, j, 1)
-                SM(nn) = Fxyz(i, j, nn)
+                SM(1) = 2 * Fxyz(i, j, 1)
+                SM(nn) = 2 * Fxyz(i, j, nn)
                 For k = 2 To nn - 1
                     SM(k) = 3 / (2 * Dz1) * (Fxy(i, j, k + 1) - Fxy(i, j, k - 1))
                 Next k

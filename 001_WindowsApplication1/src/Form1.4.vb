@@ -447,7 +447,7 @@ Partial Public Class Form1
     ''' The question is asked only when Label8 reads exactly 未出力. Any other text, including an empty
     ''' label, quits without asking.
     ''' </summary>
-    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         '-------------------------------------------------------------------------------------------------
         'Subの名前：フォーム終了
         '機能　　　：ボタンを押せば終了

@@ -50,7 +50,7 @@ Partial Public Class Form1
     Friend WithEvents Button5 As System.Windows.Forms.Button
     Friend WithEvents Button13 As System.Windows.Forms.Button
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim h As Byte
         Dim f As Date
         Dim g As Date
