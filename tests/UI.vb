@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Text.RegularExpressions
 Imports System.Threading
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -37,6 +38,12 @@ Friend Module UI
         If err IsNot Nothing Then Throw New Exception(err.Message, err)
     End Sub
 
+    Friend ReadOnly Property Forms As Global.WindowsApplication1.My.MyProject.MyForms
+        Get
+            Return Global.WindowsApplication1.My.MyProject.Forms
+        End Get
+    End Property
+
     ''' <summary>The program's main window, started as the program starts it.</summary>
     Friend Function Program() As Global.WindowsApplication1.Form1
         Dim f = Global.WindowsApplication1.My.MyProject.Forms.Form1
@@ -71,13 +78,20 @@ Friend Module UI
     Private Sub AnswerDialogs()
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Visible OrElse f.IsDisposed OrElse f.GetType().Assembly Is GetType(Global.WindowsApplication1.Form1).Assembly Then Continue For
-            If Pending.Count = 0 Then Exit Sub
-            Dim reply = Pending.Dequeue()
             Dim message = TryCast(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f), String)
+            If Pending.Count = 0 Then
+                Seen.Add("unanswered " & f.Text & ":" & message)
+                f.Close()
+                Exit Sub
+            End If
+            Dim reply = Pending.Dequeue()
             Dim all = Controls(f).ToList()
+            If message Is Nothing Then message = String.Concat(all.OfType(Of Label).Select(Function(l) l.Text))
             Dim nameLabel = all.OfType(Of Label).FirstOrDefault(Function(l) l.Text.StartsWith("File name"))
             If nameLabel Is Nothing Then Seen.Add(f.Text & ":" & If(message, ""))
-            If nameLabel IsNot Nothing Then
+            If nameLabel IsNot Nothing And reply = "Cancel" Then
+                Click(all, "Cancel")
+            ElseIf nameLabel IsNot Nothing Then
                 Dim box = all.OfType(Of ComboBox).Where(Function(x) x.Parent Is nameLabel.Parent).OrderBy(Function(x) Math.Abs(x.Top - nameLabel.Top)).First()
                 box.Text = reply
                 Click(all, If(f.Text.StartsWith("Save"), "Save", "Open"))
@@ -112,11 +126,11 @@ Friend Module UI
     End Function
 
     ''' <summary>Twenty measuring points with whole coordinates in the 0..10 cube.</summary>
-    Friend ReadOnly Spots As Integer()() = MakeSpots()
+    Friend ReadOnly Spots As Double()() = MakeSpots()
 
-    Private Function MakeSpots() As Integer()()
+    Private Function MakeSpots() As Double()()
         Dim rnd As New Random(5)
-        Return Enumerable.Range(1, 20).Select(Function(q) {rnd.Next(0, 11), rnd.Next(0, 11), rnd.Next(0, 11)}).ToArray()
+        Return Enumerable.Range(1, 20).Select(Function(q) New Double() {rnd.Next(0, 11), rnd.Next(0, 11), rnd.Next(0, 11)}).ToArray()
     End Function
 
     Friend Function Linear(x As Double, y As Double, z As Double) As Double
@@ -128,7 +142,7 @@ Friend Module UI
     End Function
 
     ''' <summary>Writes the points with the field's values as a measurement file, ended by a 0 id.</summary>
-    Friend Function Points(field As Func(Of Double, Double, Double, Double), Optional spotList As Integer()() = Nothing) As String
+    Friend Function Points(field As Func(Of Double, Double, Double, Double), Optional spotList As Double()() = Nothing) As String
         Dim file = Path.Combine(Folder(), "points.csv")
         Dim lines = (If(spotList, Spots)).Select(Function(p, q) $"{q + 1},{p(0)},{p(1)},{p(2)},{field(p(0), p(1), p(2))}").ToList()
         lines.Add("0,0,0,0,0")
@@ -154,8 +168,31 @@ Friend Module UI
     End Function
 
     Friend Function Numbers(file As String) As Double()
-        Return IO.File.ReadAllText(file).Split({" "c, ","c, vbCr(0), vbLf(0)}, StringSplitOptions.RemoveEmptyEntries).
+        Return Nums(IO.File.ReadAllText(file))
+    End Function
+
+    Friend Function Nums(text As String) As Double()
+        Return text.Split({" "c, ","c, vbCr(0), vbLf(0)}, StringSplitOptions.RemoveEmptyEntries).
             Select(Function(t) Double.Parse(t, Globalization.CultureInfo.InvariantCulture)).ToArray()
+    End Function
+
+    ''' <summary>Presses a button that asks where to save, answers the further dialogs and returns the file's text.</summary>
+    Friend Function Saved(b As Button, ParamArray more() As String) As String
+        Dim file = Path.Combine(Folder(), "out.wrl")
+        Answer({file}.Concat(more).ToArray())
+        Press(b)
+        Return IO.File.ReadAllText(file)
+    End Function
+
+    ''' <summary>The numbers of every "name[ ... ]" list of a VRML text, one array a list.</summary>
+    Friend Function Lists(text As String, name As String) As List(Of Double())
+        Return Regex.Matches(text, "(?<![A-Za-z])" & name & "\[([^\]]*)\]").Cast(Of Match)().Select(Function(m) Nums(m.Groups(1).Value)).ToList()
+    End Function
+
+    ''' <summary>Measuring points on every node of the 0..10 cube with n nodes an axis.</summary>
+    Friend Function Nodes(n As Integer) As Double()()
+        Dim d = 10 / (n - 1)
+        Return (From i In Enumerable.Range(0, n) From j In Enumerable.Range(0, n) From k In Enumerable.Range(0, n) Select New Double() {i * d, j * d, k * d}).ToArray()
     End Function
 
     ''' <summary>Checks grid values (k fastest, then j, then i) against a field on the 0..10 cube.</summary>

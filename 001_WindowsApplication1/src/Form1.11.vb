@@ -464,7 +464,7 @@ EndFor1:
                         delta(ii, 2) = Pn(n + 2)
                         delta(ii, 3) = Pn(n + 4)
                         ii = ii + 1
-                    ElseIf Ash4 = 4 Or Ash4 = 4 And j = Ny - 1 Then
+                    ElseIf Ash4 = 4 Or Ash5 = 4 And j = Ny - 1 Then
                         For m = 1 To PPN
                             If Ash7(m) = 3 Then
                                 n = m - 1

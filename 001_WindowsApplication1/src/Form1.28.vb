@@ -116,7 +116,7 @@ Partial Public Class Form1
         PrintLine(FileNo, "}")
     End Sub
 
-    Private Sub Button12_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button12_Click(sender As System.Object, e As System.EventArgs) Handles Button12.Click
 
         SitenOK()
         ' The empty-text check is needed because Val("") returns 0, which would pass the range

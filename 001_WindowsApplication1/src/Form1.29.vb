@@ -7,7 +7,7 @@ Partial Public Class Form1
     ''' chosen file and opens it in Form3. Each Transform uses the same rotation, so all parts stay
     ''' aligned.
     ''' </summary>
-    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
         ' Val of an empty string gives 0, so the empty tests must stay separate. Only a negative
         ' face count is rejected here.
         If (StartT.Text = "") Or (FaceNT.Text = "") Or (IntervalT.Text = "") Or (Val(FaceNT.Text) < 0) Then
@@ -405,7 +405,7 @@ Partial Public Class Form1
 
 
             ' These append to the open file, so they must run before FileClose.
-            If PointColorCk.Checked = True Then Call PointData()
+            If PointColorCk.Checked = True Or PointCk.Checked = True Then Call PointData()
             If GridLineCk.Checked = True Then Call GridLine()
             If GridS3Ck.Checked = True Then Call GridS3()
 

@@ -242,7 +242,7 @@ Partial Public Class Form1
         e.Graphics.DrawLine(Pens.Black, 77, 328, 80, 318)
     End Sub
 
-    Private Sub TabPage4_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub TabPage4_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TabPage4.MouseMove
         Label13.Visible = False
         Label14.Visible = False
     End Sub

@@ -204,7 +204,7 @@ Partial Public Class Form1
     Private Sub ListBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged
     End Sub
 
-    Private Sub GroupBox3_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub GroupBox3_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles GroupBox3.Paint
         '３次元格子推定
         If Form2.Visible = False Then
             Dim g As Graphics = GroupBox3.CreateGraphics()
