@@ -199,6 +199,148 @@ Partial Public Class Form1
         End If
     End Sub
 
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+        Dim X99 As Double
+        Dim Nx2D, Ny2D As Long
+        OpenFileDialog1.InitialDirectory = ""      'はじめにフォルダ名を設定する
+        OpenFileDialog1.FileName = ""              'ファイル名を設定する
+        OpenFileDialog1.Filter = "grdファイル(*.grd)|*.grd|全てのファイル|*.*"   'フィルタ　リストから選択
+        OpenFileDialog1.FilterIndex = 2                      'ディフォルトは2[全てのファイル|*.*]
+
+        If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            Me.Cursor = Cursors.WaitCursor
+            FileOpen(1, OpenFileDialog1.FileName, OpenMode.Input)
+            Form2.Visible = True
+            Form2.ProgressBar1.Visible = True
+
+            If Grid3DOPCk.Checked = True Then
+                ' The file Button5 writes: Nx Ny Nz Xmin Ymin Zmin Dx Dy Dz, then F with k fastest,
+                ' then j, then i, and 9.0E+150 for an empty cell.
+                Input(1, Nx)
+                Input(1, Ny)
+                Input(1, Nz)
+                Input(1, Xmin)
+                Input(1, Ymin)
+                Input(1, Zmin)
+                Input(1, Dx)
+                Input(1, Dy)
+                Input(1, Dz)
+                Xmax = Xmin + (Nx - 1) * Dx
+                Ymax = Ymin + (Ny - 1) * Dy
+                Zmax = Zmin + (Nz - 1) * Dz
+                ReDim X(Nx), Y(Ny), Z(Nz), F(Nx, Ny, Nz), F1(Nx, Ny, Nz)
+                For i = 1 To Nx
+                    X(i) = Xmin + (i - 1) * Dx
+                Next i
+                For j = 1 To Ny
+                    Y(j) = Ymin + (j - 1) * Dy
+                Next j
+                For k = 1 To Nz
+                    Z(k) = Zmin + (k - 1) * Dz
+                Next k
+
+                ' F1 is the filled copy; an empty cell stays empty until points are loaded.
+                Fmin = 9.0E+150
+                Fmax = -9.0E+150
+                nn = 0
+                For i = 1 To Nx
+                    For j = 1 To Ny
+                        For k = 1 To Nz
+                            Input(1, F(i, j, k))
+                            F1(i, j, k) = F(i, j, k)
+                            If F(i, j, k) = 9.0E+150 Then
+                                nn = nn + 1
+                            Else
+                                If Fmin > F(i, j, k) Then Fmin = F(i, j, k)
+                                If Fmax < F(i, j, k) Then Fmax = F(i, j, k)
+                            End If
+                        Next k
+                    Next j
+                    Form2.ProgressBar1.Value = i / Nx * 100
+                Next i
+
+                Xmin2L.Text = Xmin
+                Ymin2L.Text = Ymin
+                Zmin2L.Text = Zmin
+                Xmax2L.Text = Xmax
+                Ymax2L.Text = Ymax
+                Zmax2L.Text = Zmax
+                Nx2L.Text = Nx
+                Ny2L.Text = Ny
+                Nz2L.Text = Nz
+                Dx2L.Text = Dx
+                Dy2L.Text = Dy
+                Dz2L.Text = Dz
+
+                ' The grid box shows the grid, which also sets the spacings, radii and section range.
+                XminT.Text = Xmin
+                YminT.Text = Ymin
+                ZminT.Text = Zmin
+                XmaxT.Text = Xmax
+                YmaxT.Text = Ymax
+                ZmaxT.Text = Zmax
+                NxT.Text = Nx
+                NyT.Text = Ny
+                NzT.Text = Nz
+
+                ' From here on the window stands as after an estimate.
+                nullL.Text = nn
+                NxxT.Enabled = (nn = 0)
+                NyyT.Enabled = (nn = 0)
+                NzzT.Enabled = (nn = 0)
+                Fmin2L.Text = Fmin
+                Fmax2L.Text = Fmax
+                Call OriginalKeep2()
+
+                Button5.Enabled = True
+                Button12.Enabled = True
+                Button6.Enabled = True
+                Button13.Enabled = True
+                PointColorCk.Enabled = True
+                XOP.Enabled = True
+                YOP.Enabled = True
+                ZOP.Enabled = True
+                ConCk.Enabled = True
+                DanmenCk.Enabled = True
+                NxoL.Text = Nx
+                NyoL.Text = Ny
+                NzoL.Text = Nz
+                DxoL.Text = Dx
+                DyoL.Text = Dy
+                DzoL.Text = Dz
+
+                GroupBox6.Text = "断面図設定"
+                DEMCk.Enabled = False
+                DEMOPCk.Enabled = True
+            ElseIf DEMOPCk.Checked = True Then
+                ' The section grid Button10 writes for a Z cut: Nx Ny Xmin Ymin Dx Dy, then the
+                ' heights with the second index fastest, on the grid's X(i) and Y(j).
+                Input(1, Nx2D)
+                Input(1, Ny2D)
+                Input(1, X99)
+                Input(1, X99)
+                Input(1, X99)
+                Input(1, X99)
+                ReDim F2D(Nx2D, Ny2D), F2D2(Nx2D, Ny2D)
+                For i = 1 To Nx2D
+                    For j = 1 To Ny2D
+                        Input(1, F2D(i, j))
+                        F2D2(i, j) = F2D(i, j)
+                    Next j
+                    Form2.ProgressBar1.Value = i / Nx2D * 100
+                Next i
+                GroupBox6.Text = "断面図設定（地形面DEM入力済）"
+                DEMCk.Enabled = True
+            End If
+            FileClose(1)
+            Form2.Visible = False
+            Form2.ProgressBar1.Visible = False
+
+            DEMFileNameL.Text = OpenFileDialog1.FileName
+            Me.Cursor = Cursors.Default
+        End If
+    End Sub
+
     Private Sub XminT_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles XminT.TextChanged
         Call TextOK()
     End Sub

@@ -313,6 +313,7 @@ Partial Public Class Form1
             GroupBox6.Text = "断面図設定"
 
             DEMCk.Enabled = False
+            DEMOPCk.Enabled = True
         ElseIf Button3.Text = "推定やり直し" Then
             XminT.Enabled = True
             YminT.Enabled = True
