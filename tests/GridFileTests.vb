@@ -48,7 +48,7 @@ Public Class GridFileTests
                   LoadGrid(f, file, False)
                   Assert.Equal({"0", "10", "0", "10", "0", "10", "5", "5", "5", "2.5", "2.5", "2.5"},
                                {f.Xmin2L.Text, f.Xmax2L.Text, f.Ymin2L.Text, f.Ymax2L.Text, f.Zmin2L.Text, f.Zmax2L.Text, f.Nx2L.Text, f.Ny2L.Text, f.Nz2L.Text, f.Dx2L.Text, f.Dy2L.Text, f.Dz2L.Text})
-                  Assert.Equal({"1", "61", "0", file}, {f.Fmin2L.Text, f.Fmax2L.Text, f.nullL.Text, f.DEMFileNameL.Text})
+                  Assert.Equal({"1", "61", "0"}, {f.Fmin2L.Text, f.Fmax2L.Text, f.nullL.Text})
                   Press(f.Button6)
                   Assert.Equal(before, Saved(f.Button9))
                   AssertGrid(Export(f), 5, AddressOf Linear)

@@ -302,12 +302,6 @@ Partial Public Class Form1
                 ZOP.Enabled = True
                 ConCk.Enabled = True
                 DanmenCk.Enabled = True
-                NxoL.Text = Nx
-                NyoL.Text = Ny
-                NzoL.Text = Nz
-                DxoL.Text = Dx
-                DyoL.Text = Dy
-                DzoL.Text = Dz
 
                 GroupBox6.Text = "断面図設定"
                 DEMCk.Enabled = False
@@ -329,14 +323,13 @@ Partial Public Class Form1
                     Next j
                     Form2.ProgressBar1.Value = i / Nx2D * 100
                 Next i
+                DEMFileNameL.Text = OpenFileDialog1.FileName
                 GroupBox6.Text = "断面図設定（地形面DEM入力済）"
                 DEMCk.Enabled = True
             End If
             FileClose(1)
             Form2.Visible = False
             Form2.ProgressBar1.Visible = False
-
-            DEMFileNameL.Text = OpenFileDialog1.FileName
             Me.Cursor = Cursors.Default
         End If
     End Sub
