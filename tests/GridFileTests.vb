@@ -8,14 +8,6 @@ Public Class GridFileTests
         Return (x + y) / 4 + z / 10
     End Function
 
-    Private Shared Function Gridded(field As Func(Of Double, Double, Double, Double)) As Form1
-        Dim f = Program()
-        Load(f, Points(field, Nodes(5)), 5)
-        Press(f.Button3)
-        Press(f.Button6)
-        Return f
-    End Function
-
     Private Shared Sub LoadGrid(f As Form1, file As String, dem As Boolean)
         If dem Then f.DEMOPCk.Checked = True Else f.Grid3DOPCk.Checked = True
         Answer(file)

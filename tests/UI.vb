@@ -46,7 +46,7 @@ Friend Module UI
 
     ''' <summary>The program's main window, started as the program starts it.</summary>
     Friend Function Program() As Global.WindowsApplication1.Form1
-        Dim f = Global.WindowsApplication1.My.MyProject.Forms.Form1
+        Dim f = Forms.Form1
         f.Show()
         Application.DoEvents()
         Return f
@@ -158,6 +158,18 @@ Friend Module UI
         f.XmaxT.Text = "10" : f.YmaxT.Text = "10" : f.ZmaxT.Text = "10"
         f.NxT.Text = n.ToString() : f.NyT.Text = n.ToString() : f.NzT.Text = n.ToString()
     End Sub
+
+    ''' <summary>
+    ''' Estimates a field measured on every node of the 0..10 cube, so the grid holds it exactly,
+    ''' and sets the isosurface levels with 「自動」.
+    ''' </summary>
+    Friend Function Gridded(field As Func(Of Double, Double, Double, Double), Optional n As Integer = 5) As Global.WindowsApplication1.Form1
+        Dim f = Program()
+        Load(f, Points(field, Nodes(n)), n)
+        Press(f.Button3)
+        Press(f.Button6)
+        Return f
+    End Function
 
     ''' <summary>Writes the grid with 「格子データ出力」 and returns the numbers of the .grd file.</summary>
     Friend Function Export(f As Global.WindowsApplication1.Form1) As Double()

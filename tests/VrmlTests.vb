@@ -3,14 +3,6 @@ Imports WindowsApplication1
 
 ''' <summary>Isosurfaces, sections, points, animation, legend, colour tables, VRML history, data distribution, view and light.</summary>
 Public Class VrmlTests
-    ''' <summary>Estimates a field measured on every node of the 0..10 cube, so the grid holds it exactly.</summary>
-    Private Shared Function Gridded(field As Func(Of Double, Double, Double, Double), Optional n As Integer = 5) As Form1
-        Dim f = Program()
-        Load(f, Points(field, Nodes(n)), n)
-        Press(f.Button3)
-        Return f
-    End Function
-
     ''' <summary>The colour band of a value, as the program assigns it: 1 below Sta, ColorNo from the last band up.</summary>
     Private Shared Function Band(value As Double, sta As Double, ed As Double, count As Integer) As Integer
         Return Math.Max(1, Math.Min(count, CInt(Math.Floor((value - sta) / ((ed - sta) / count))) + 1))
@@ -34,7 +26,6 @@ Public Class VrmlTests
     Public Sub Automatic_levels_run_from_the_minimum_past_the_maximum()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear)
-                  Press(f.Button6)
                   Assert.Equal({"1", "5", "16", "65", "65"}, {f.StartT.Text, f.FaceNT.Text, f.IntervalT.Text, f.EndT.Text, f.EndL.Text})
                   Assert.True(f.Button9.Enabled And f.Button14.Enabled)
                   f.StartT.Text = "0" : f.FaceNT.Text = "4" : f.EndT.Text = "10"
@@ -59,7 +50,6 @@ Public Class VrmlTests
     Public Sub Isosurface_vrml_puts_every_vertex_on_its_level()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear)
-                  Press(f.Button6)
                   Dim text = Saved(f.Button9)
                   Assert.StartsWith("#VRML V2.0 utf8", text)
                   Dim points = Lists(text, "point"), faces = Lists(text, "coordIndex")
@@ -80,7 +70,6 @@ Public Class VrmlTests
     Public Sub Isosurface_options_add_transparency_grid_lines_points_and_light()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear, 3)
-                  Press(f.Button6)
                   f.ToumeiCK.Checked = True : f.XGridCk.Checked = True : f.PointCk.Checked = True
                   f.GridS3Ck.Checked = True : f.hedlightCk.Checked = True : f.BackCk.Checked = True
                   Dim text = Saved(f.Button9)
@@ -100,7 +89,6 @@ Public Class VrmlTests
     Public Sub A_single_value_surface_asks_for_more_values()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear)
-                  Press(f.Button6)
                   f.TouchiVC.Checked = True
                   f.TouchiVT.Text = "20"
                   Dim points = Lists(Saved(f.Button9, "30|OK", "Cancel"), "point")
@@ -116,7 +104,6 @@ Public Class VrmlTests
     Public Sub Sections_cut_the_grid_at_the_typed_position_in_each_direction()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear)
-                  Press(f.Button6)
                   f.SokumenCk.Checked = True
                   For Each cut In {f.XOP, f.YOP, f.ZOP}
                       cut.Checked = True
@@ -143,7 +130,6 @@ Public Class VrmlTests
     Public Sub Section_contours_lie_on_the_levels()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear)
-                  Press(f.Button6)
                   f.SokumenCk.Checked = True
                   f.ConCk.Checked = True
                   f.DanmenT.Text = "5"
@@ -161,7 +147,6 @@ Public Class VrmlTests
     Public Sub Without_sides_further_cuts_are_offered_in_turn()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear)
-                  Press(f.Button6)
                   f.DanmenT.Text = "5"
                   Dim text = Saved(f.Button10, "2.5|OK", "Cancel", "OK", "7.5|OK", "Cancel", "Cancel")
                   Dim sections = Lists(text, "point")
@@ -178,7 +163,6 @@ Public Class VrmlTests
     Public Sub Section_grid_file_holds_the_cut_values_with_its_header()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear)
-                  Press(f.Button6)
                   f.ZOP.Checked = True
                   f.DanmenT.Text = "5"
                   f.DanmenCk.Checked = True
@@ -197,7 +181,6 @@ Public Class VrmlTests
     Public Sub A_cut_outside_the_grid_is_refused()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear)
-                  Press(f.Button6)
                   f.DanmenT.Text = "11"
                   Answer("OK", "Cancel")
                   Press(f.Button10)
@@ -210,7 +193,6 @@ Public Class VrmlTests
     Public Sub Isosurface_and_section_go_into_one_file_with_the_points()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear, 3)
-                  Press(f.Button6)
                   f.DanmenT.Text = "5"
                   f.PointCk.Checked = True
                   Dim text = Saved(f.Button11)
@@ -253,7 +235,6 @@ Public Class VrmlTests
     Public Sub Animation_shows_each_surface_in_turn()
         OnSta(Sub()
                   Dim f = Gridded(AddressOf Linear)
-                  Press(f.Button6)
                   f.DtT.Text = "2" : f.EDtT.Text = "0.5"
                   Dim text = Saved(f.Button14)
                   Assert.Equal("VRML_動画", Forms.Form5.Text)

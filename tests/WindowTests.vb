@@ -5,14 +5,6 @@ Imports WindowsApplication1
 
 ''' <summary>Legend, colour tables, VRML history, data distribution, view and light.</summary>
 Public Class WindowTests
-    Private Shared Function Gridded() As Form1
-        Dim f = Program()
-        Load(f, Points(AddressOf Linear, Nodes(3)), 3)
-        Press(f.Button3)
-        Press(f.Button6)
-        Return f
-    End Function
-
     ''' <summary>Raises a protected On... event method of a control, as the mouse would.</summary>
     Private Shared Sub Raise(c As Control, name As String, args As EventArgs)
         GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {args})
@@ -36,7 +28,7 @@ Public Class WindowTests
     <Fact>
     Public Sub Legend_shows_the_colour_table_then_only_the_surfaces()
         OnSta(Sub()
-                  Dim f = Gridded()
+                  Dim f = Gridded(AddressOf Linear, 3)
                   Press(f.Button13)
                   Dim legend = Forms.Form4
                   Assert.True(legend.Visible)
@@ -56,7 +48,7 @@ Public Class WindowTests
     <Fact>
     Public Sub Colour_tables_come_built_in_or_from_a_file()
         OnSta(Sub()
-                  Dim f = Gridded()
+                  Dim f = Gridded(AddressOf Linear, 3)
                   For Each pair In {(0, 155), (1, 100), (2, 60)}
                       f.ColorTableCom.SelectedIndex = pair.Item1
                       Assert.Equal(pair.Item2.ToString(), f.Label25.Text)
@@ -118,7 +110,7 @@ Public Class WindowTests
     <Fact>
     Public Sub View_and_light_settings_set_the_viewpoint_and_the_light()
         OnSta(Sub()
-                  Dim f = Gridded()
+                  Dim f = Gridded(AddressOf Linear, 3)
                   f.TabControl1.SelectedTab = f.TabPage4
                   f.XDT.Text = "2"
                   Assert.Equal("30", f.RT.Text)
