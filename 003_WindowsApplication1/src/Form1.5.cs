@@ -239,7 +239,7 @@ namespace WindowsApplication1
                                 // directly. This test comes before the MNP check, so such a node
                                 // is never flagged. It also keeps the divisions by u, v or t below
                                 // from dividing by zero.
-                                if (u == 0.0D & v == 0.0D & t == 0.0D)
+                                if (count > 0L & u == 0.0D & v == 0.0D & t == 0.0D)
                                 {
                                     F[(int)i, (int)j, (int)k] = Fm;
                                 }
