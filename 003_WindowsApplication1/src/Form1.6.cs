@@ -116,7 +116,7 @@ namespace WindowsApplication1
                                     // A displaced nearest point is added to the sums with the
                                     // weight for its own distance Rm, which is still its value at
                                     // this moment. Rm is updated only after the additions.
-                                    if (n > 1L)
+                                    if (num > 0L)
                                     {
                                         // Example: Rm = 3, α = 4, s = 1 gives (9 + 16)^1 = 25, so
                                         // Wn = 0.04.
@@ -192,9 +192,9 @@ namespace WindowsApplication1
                                         v = Ym - Y[checked((int)j)];
                                         t = Zm - Z[checked((int)k)];
                                     }
-                                    else if (n == 1L)
+                                    else if (num == 0L)
                                     {
-                                        // This branch handles the very first point scanned.
+                                        // This branch handles the first point found within Ro.
                                         // Nothing has been summed yet, so the point only becomes
                                         // the nearest candidate.
                                         Rm = R;
@@ -274,10 +274,10 @@ namespace WindowsApplication1
                             // A node that coincides with its nearest point takes that point's
                             // value directly. This also keeps the divisions by u, v or t below
                             // from seeing three zeros at once.
-                            if (u == 0.0 & v == 0.0 & t == 0.0)
+                            if (num > 0L & u == 0.0 & v == 0.0 & t == 0.0)
                             {
-                                // Fm is taken as-is, whatever num is. A coincident node is never
-                                // marked as sparse.
+                                // Fm is taken as-is once any point lies within Ro. A coincident node
+                                // is never marked as sparse.
                                 F[checked((int)i), checked((int)j), checked((int)k)] = Fm;
                             }
                             else if (num < MNP)
@@ -658,11 +658,16 @@ namespace WindowsApplication1
                         }
                         else
                         {
-                            // In this mode, a coincident nearest point is not short-circuited. It
-                            // goes through the fit like any other node.
+                            // In this mode, a coincident nearest point is short-circuited only when
+                            // its weight is infinite (Wm is zero). Otherwise it goes through the fit
+                            // like any other node.
                             if (num < MNP)
                             {
                                 F[checked((int)i), checked((int)j), checked((int)k)] = 9E+150;
+                            }
+                            else if (Wm == 0.0)
+                            {
+                                F[checked((int)i), checked((int)j), checked((int)k)] = Fm;
                             }
                             else
                             {
