@@ -25,6 +25,8 @@ namespace WindowsApplication1
                 double RRk;
                 double RRR;
                 double RR;
+                try
+                {
                 FileSystem.FileOpen(1, OpenFileDialog1.FileName, OpenMode.Input, OpenAccess.Default, OpenShare.Default, -1);
 
                 j = 1;
@@ -70,6 +72,13 @@ namespace WindowsApplication1
                     FileSystem.Input(1, ref Fp[(int)i]);
                 }
                 FileSystem.FileClose(1);
+                }
+                catch
+                {
+                    FileSystem.FileClose(1);
+                    Cursor = Cursors.Default;
+                    throw;
+                }
 
                 FileNameL.Text = OpenFileDialog1.FileName;
 
