@@ -20,7 +20,7 @@ namespace WindowsApplication1
             {
                 s = Conversions.ToString(Interaction.MsgBox("断面を切る位置を入力してください。"));
             }
-            else if (!(Conversion.Val(minL.Text) <= Conversion.Val(DanmenT.Text) & Conversion.Val(DanmenT.Text) <= Conversion.Val(maxL.Text)))
+            else if (string.Compare(DanmenT.Text, "") != 0 && !(Conversion.Val(minL.Text) <= Conversion.Val(DanmenT.Text) & Conversion.Val(DanmenT.Text) <= Conversion.Val(maxL.Text)))
             {
                 s = Conversions.ToString(Interaction.MsgBox("範囲外です"));
             }
