@@ -115,6 +115,12 @@ Public Class EstimateTests
                                                Dim near = Spots.OrderBy(Function(p) (x - p(0)) ^ 2 + (y - p(1)) ^ 2 + (z - p(2)) ^ 2).First()
                                                Return Quadratic(near(0), near(1), near(2))
                                            End Function)
+                  ' 重みなし: every point within the radius counts once, whichever point comes first.
+                  Press(f.Button3)
+                  f.CheckBox1.Checked = True
+                  f.RoT.Text = "8"
+                  Estimate(f)
+                  AssertGrid(Export(f), 3, Function(x, y, z) Spots.Where(Function(p) (x - p(0)) ^ 2 + (y - p(1)) ^ 2 + (z - p(2)) ^ 2 <= 64).Average(Function(p) Quadratic(p(0), p(1), p(2))))
               End Sub)
     End Sub
 

@@ -36,7 +36,7 @@ Partial Public Class Form1
                             R = ((Xp(n) - X(i)) ^ 2 + (Yp(n) - Y(j)) ^ 2 + (Zp(n) - Z(k)) ^ 2) ^ 0.5
                             If R <= Ro Then
                                 If Rm > R Then
-                                    If n > 1 Then
+                                    If counter > 0 Then
                                         ' A nearer point has been found, so the previous nearest
                                         ' is moved into the ordinary sum with its own distance Rm.
                                         Wn = 1 / (Rm ^ 2 + α ^ 2) ^ s
@@ -46,7 +46,7 @@ Partial Public Class Form1
                                         Rmin = n
                                         Fm = Fp(n)
                                         Wm = (Rm ^ 2 + α ^ 2) ^ s
-                                    ElseIf n = 1 Then
+                                    ElseIf counter = 0 Then
                                         Rm = R
                                         Rmin = n
                                         Fm = Fp(n)

@@ -48,7 +48,7 @@ namespace WindowsApplication1
                                     // order.
                                     if (Rm > R)
                                     {
-                                        if (n > 1L)
+                                        if (count > 0L)
                                         {
                                             Wn = 1.0D / Math.Pow(Math.Pow(Rm, 2.0D) + Math.Pow(α, 2.0D), s);
                                             WF += Wn * Fp[(int)Rmin];
@@ -58,7 +58,7 @@ namespace WindowsApplication1
                                             Fm = Fp[(int)n];
                                             Wm = Math.Pow(Math.Pow(Rm, 2.0D) + Math.Pow(α, 2.0D), s);
                                         }
-                                        else if (n == 1L)
+                                        else if (count == 0L)
                                         {
                                             Rm = R;
                                             Rmin = n;
@@ -162,7 +162,7 @@ namespace WindowsApplication1
                                         // Same hand-over as in the averaging method. All sums for
                                         // the previous nearest point use Rmin and the old Rm, so
                                         // they must run before Rmin and Rm are replaced.
-                                        if (n > 1L)
+                                        if (count > 0L)
                                         {
                                             Wn = 1.0D / Math.Pow(Math.Pow(Rm, 2.0D) + Math.Pow(α, 2.0D), s);
                                             Wa += Wn;
@@ -192,7 +192,7 @@ namespace WindowsApplication1
                                             v = Ym - Y[(int)j];
                                             t = Zm - Z[(int)k];
                                         }
-                                        else if (n == 1L)
+                                        else if (count == 0L)
                                         {
                                             Rm = R;
                                             Rmin = n;
