@@ -16,6 +16,12 @@ Public Class EstimateTests
                   Dim file = Path.Combine(Folder(), "m.txt")
                   IO.File.WriteAllText(file, "7,1,2,3,4" & vbCrLf & "3 -5 20 0.5 -1" & vbCrLf & "9" & vbCrLf & "8,4,6,40" & vbCrLf & "0,0,0,0,0" & vbCrLf & "5,100,100,100,100")
                   Dim f = Program()
+                  ' A file without its 0 id ends the read; the next load still opens its file.
+                  Dim cut = Path.Combine(Folder(), "cut.txt")
+                  IO.File.WriteAllText(cut, "7,1,2,3,4")
+                  Answer(cut)
+                  Assert.ThrowsAny(Of Exception)(Sub() Press(f.Button1))
+                  Assert.Equal(Cursors.Default, f.Cursor)
                   Answer(file)
                   Press(f.Button1)
                   Assert.Equal("3", f.DataL.Text)

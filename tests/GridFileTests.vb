@@ -37,6 +37,10 @@ Public Class GridFileTests
               End Sub)
         OnSta(Sub()
                   Dim f = Program()
+                  ' A grid cut short ends the read; the next load still opens its file.
+                  Dim cut = Path.Combine(Folder(), "cut.grd")
+                  IO.File.WriteAllText(cut, " 5  5  5  0  0  0  2.5  2.5  2.5 " & vbCrLf & "1 2")
+                  Assert.ThrowsAny(Of Exception)(Sub() LoadGrid(f, cut, False))
                   LoadGrid(f, file, False)
                   Assert.Equal({"0", "10", "0", "10", "0", "10", "5", "5", "5", "2.5", "2.5", "2.5"},
                                {f.Xmin2L.Text, f.Xmax2L.Text, f.Ymin2L.Text, f.Ymax2L.Text, f.Zmin2L.Text, f.Zmax2L.Text, f.Nx2L.Text, f.Ny2L.Text, f.Nz2L.Text, f.Dx2L.Text, f.Dy2L.Text, f.Dz2L.Text})

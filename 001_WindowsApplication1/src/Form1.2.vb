@@ -65,6 +65,7 @@ Partial Public Class Form1
 
         If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Me.Cursor = Cursors.WaitCursor
+            Try
             FileOpen(1, OpenFileDialog1.FileName, OpenMode.Input)
 
             j = 1
@@ -118,6 +119,12 @@ Partial Public Class Form1
             Form2.Visible = False
             Form2.ProgressBar1.Visible = False
             FileClose(1)
+            Catch
+                ' A bad record must not leave file number 1 open for the next load.
+                FileClose(1)
+                Me.Cursor = Cursors.Default
+                Throw
+            End Try
 
             FileNameL.Text = OpenFileDialog1.FileName
             ' Min and max start from the first point rather than 0, so a range lying entirely
@@ -209,6 +216,7 @@ Partial Public Class Form1
 
         If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Me.Cursor = Cursors.WaitCursor
+            Try
             FileOpen(1, OpenFileDialog1.FileName, OpenMode.Input)
             Form2.Visible = True
             Form2.ProgressBar1.Visible = True
@@ -328,6 +336,11 @@ Partial Public Class Form1
                 DEMCk.Enabled = True
             End If
             FileClose(1)
+            Catch
+                FileClose(1)
+                Me.Cursor = Cursors.Default
+                Throw
+            End Try
             Form2.Visible = False
             Form2.ProgressBar1.Visible = False
             Me.Cursor = Cursors.Default
