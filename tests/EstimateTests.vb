@@ -144,6 +144,19 @@ Public Class EstimateTests
                   f.CheckBox1.Checked = False
                   Assert.Equal({"0", "4"}, {f.αT.Text, f.sT.Text})
                   Assert.True(f.αT.Enabled And f.sT.Enabled)
+                  ' Loading points opens s again while 重みなし stays ticked; with α = 0 a point on
+                  ' a node then weighs infinitely and gives the node its value.
+                  f.CheckBox1.Checked = True
+                  Load(f, Points(AddressOf Linear, Nodes(3)))
+                  f.sT.Text = "4" : f.MNPT.Text = "12"
+                  For Each near In {False, True}
+                      For Each method In {"1次式", "2次式"}
+                          f.kinboudataCk.Checked = near
+                          Estimate(f, method)
+                          AssertGrid(Export(f), 3, AddressOf Linear)
+                          Press(f.Button3)
+                      Next
+                  Next
               End Sub)
     End Sub
 

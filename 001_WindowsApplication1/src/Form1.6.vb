@@ -269,6 +269,9 @@ Partial Public Class Form1
 
                         F(i, j, k) = b(nn) / a(nn, nn)
 line:
+                    ElseIf CheckBox1.Checked And Wm = 0 Then
+                        ' α = 0 and a point on the node: its weight is infinite, so it gives the value.
+                        F(i, j, k) = Fm
                     ElseIf CheckBox1.Checked Then
 
                         ' These are weighted least-squares normal equations for a value plus x, y

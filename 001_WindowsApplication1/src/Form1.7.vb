@@ -684,6 +684,9 @@ Partial Public Class Form1
                         End If
 
 
+                    ElseIf CheckBox1.Checked = True And Wm = 0 Then
+                        ' α = 0 and a point on the node: its weight is infinite, so it gives the value.
+                        F(i, j, k) = Fm
                     ElseIf CheckBox1.Checked = True Then
 
                         ' Each entry is Wm times the full weighted normal equations with the

@@ -460,6 +460,9 @@ Partial Public Class Form1
                             F(i, j, k) = b(nn) / a(nn, nn)
                         End If
 
+                    ElseIf CheckBox1.Checked = True And Wm = 0 Then
+                        ' α = 0 and a point on the node: its weight is infinite, so it gives the value.
+                        F(i, j, k) = Fm
                     ElseIf CheckBox1.Checked = True Then
                         ' Checked: weighted least-squares normal equations for c + gx·dx + gy·dy +
                         ' gz·dz, multiplied through by Wm as in Weight_Average_Ro. The nearest

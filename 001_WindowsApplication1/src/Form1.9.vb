@@ -884,9 +884,11 @@ Partial Public Class Form1
                     End If
 
                     ' The two If blocks test the same check box, so exactly one runs per grid
-                    ' point. This formulation never divides by an offset, so it needs no
-                    ' zero-offset special case.
-                    If CheckBox1.Checked = True Then
+                    ' point. This formulation never divides by an offset; only a point on the node
+                    ' with α = 0 (Wm = 0, an infinite weight) gives the value directly.
+                    If CheckBox1.Checked = True And Wm = 0 Then
+                        F(i, j, k) = Fm
+                    ElseIf CheckBox1.Checked = True Then
 
                         ' These are the weighted least-squares normal equations multiplied through
                         ' by Wm. Rows follow the term order constant, x, y, z, xy, yz, xz, xx, yy,

@@ -309,12 +309,16 @@ namespace WindowsApplication1
 								F[(int)i, (int)j, (int)k] = b[1];
 							}
 						}
+						else if (CheckBox1.Checked & Wm == 0.0)
+						{
+							// α = 0 and a point on the node: its weight is infinite, so it gives the value.
+							F[(int)i, (int)j, (int)k] = Fm;
+						}
 						else if (CheckBox1.Checked)
 						{
 							// Checked: ordinary weighted least-squares normal equations,
 							// multiplied through by Wm so the nearest point's weight 1/Wm becomes
-							// 1. That keeps the matrix finite when Wm is 0. The matrix is
-							// symmetric.
+							// 1. The matrix is symmetric.
 							a[1, 1] = 1.0 + Wa * Wm;
 							a[1, 2] = u + WX * Wm;
 							a[1, 3] = v + WY * Wm;

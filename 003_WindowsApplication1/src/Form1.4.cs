@@ -669,6 +669,11 @@ public partial class Form1 : System.Windows.Forms.Form
                             F[i, j, k] = b[1];
                         }
                     }
+                    else if (Wm == 0.0)
+                    {
+                        // α = 0 and a point on the node: its weight is infinite, so it gives the value.
+                        F[i, j, k] = Fm;
+                    }
                     else
                     {
                         // This is a symmetric 10×10 system, a[r, c] equal to a[c, r]. Each entry

@@ -338,6 +338,11 @@ namespace WindowsApplication1
                                 {
                                     F[(int)i, (int)j, (int)k] = 9E+150D;
                                 }
+                                else if (Wm == 0.0D)
+                                {
+                                    // α = 0 and a point on the node: its weight is infinite, so it gives the value.
+                                    F[(int)i, (int)j, (int)k] = Fm;
+                                }
                                 else
                                 {
                                     // These are the full weighted least-squares normal equations,

@@ -541,6 +541,9 @@ Partial Public Class Form1
                             ' value at the cell. Column 1 is the constant term in every branch.
                             F(i, j, k) = b(1)
                         End If
+                    ElseIf CheckBox1.Checked = True And Wm = 0 Then
+                        ' α = 0 and a point on the node: its weight is infinite, so it gives the value.
+                        F(i, j, k) = Fm
                     ElseIf CheckBox1.Checked = True Then
                         '通常の2次元のHokan計算
                         a(1, 1) = 1 + Wa * Wm

@@ -373,9 +373,12 @@ Partial Public Class Form1
                             Call Gauss_Jordan()
                             F(i, j, k) = b(1)
                         End If
+                    ElseIf CheckBox1.Checked = True And Wm = 0 Then
+                        ' α = 0 and a point on the node: its weight is infinite, so it gives the value.
+                        F(i, j, k) = Fm
                     ElseIf CheckBox1.Checked = True Then
                         ' Checked, the nearest point joins the weighted normal equations with
-                        ' weight 1 / Wm, scaled by Wm so that Wm = 0 still gives a finite system.
+                        ' weight 1 / Wm, scaled by Wm.
                         a(1, 1) = 1 + Wa * Wm
                         a(1, 2) = u + WX * Wm
                         a(1, 3) = v + WY * Wm
