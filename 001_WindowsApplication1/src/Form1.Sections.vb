@@ -430,6 +430,7 @@ Partial Public Class Form1
         iso = iii
         For j = 1 To Ny
             If DEMCk.Checked Then
+                QDem = 9.0E+150
                 ' Terrain height at the cut, interpolated along x in the same way as the values.
                 Z2D(j) = (F2D(iii, j) - F2D(ii, j)) * (Val(DanmenT.Text) - X(ii)) / (X(iii) - X(ii)) + F2D(ii, j)
             End If
