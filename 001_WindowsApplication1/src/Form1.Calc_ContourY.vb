@@ -166,7 +166,7 @@ Partial Public Class Form1
                                 ElseIf RecordCount = 3 Then
                                     ' With 3 edges, only two cases emit points. When r lies on the
                                     ' left corner, the bottom point is dropped. When rrr equals
-                                    ' X(i), the bottom, left and right points are emitted. Any
+                                    ' X(i), the left point is dropped. Any
                                     ' other three-edge case emits nothing.
                                     If r - X(i) = 0 Then
                                         If tt = 1 Then
@@ -186,8 +186,8 @@ Partial Public Class Form1
                                             PxL(CreatePointCount) = (r) : PyL(CreatePointCount) = Z(j) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
                                             CreatePointCount = CreatePointCount + 1
                                         End If
-                                        If t = 1 Then
-                                            PxL(CreatePointCount) = X(i) : PyL(CreatePointCount) = rr : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
+                                        If tt = 1 Then
+                                            PxL(CreatePointCount) = rrr : PyL(CreatePointCount) = Z(j + 1) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
                                             CreatePointCount = CreatePointCount + 1
                                         End If
                                         If ww = 1 Then
