@@ -167,9 +167,9 @@ Partial Public Class Form1
                                         s = s + 1
                                     End If
                                 ElseIf w = 3 Then
-                                    ' A bottom crossing at the lower-left corner is dropped, and
-                                    ' the remaining crossings are stored. If neither test matches,
-                                    ' the cell adds no points for this level.
+                                    ' The crossing counted at the corner that lies on the level is
+                                    ' dropped, and the remaining crossings are stored. If no test
+                                    ' matches, the cell adds no points for this level.
                                     If P1x - X(i) = 0 Then
                                         If minX = 1 Then
                                             PxL(s) = P2x
@@ -189,7 +189,45 @@ Partial Public Class Form1
                                             PzL(s) = StCoD + CoDz * (k - 1)
                                             s = s + 1
                                         End If
-                                    ElseIf P2x - X(i) = 0 Then
+                                    ElseIf P2y - Y(j + 1) = 0 Then
+                                        If minY = 1 Then
+                                            PxL(s) = P1x
+                                            PyL(s) = Y(j)
+                                            PzL(s) = StCoD + CoDz * (k - 1)
+                                            s = s + 1
+                                        End If
+                                        If minX = 1 Then
+                                            PxL(s) = P2x
+                                            PyL(s) = Y(j + 1)
+                                            PzL(s) = StCoD + CoDz * (k - 1)
+                                            s = s + 1
+                                        End If
+                                        If maxX = 1 Then
+                                            PxL(s) = X(i + 1)
+                                            PyL(s) = P1y
+                                            PzL(s) = StCoD + CoDz * (k - 1)
+                                            s = s + 1
+                                        End If
+                                    ElseIf P1y - Y(j) = 0 Then
+                                        If minY = 1 Then
+                                            PxL(s) = P1x
+                                            PyL(s) = Y(j)
+                                            PzL(s) = StCoD + CoDz * (k - 1)
+                                            s = s + 1
+                                        End If
+                                        If minX = 1 Then
+                                            PxL(s) = P2x
+                                            PyL(s) = Y(j + 1)
+                                            PzL(s) = StCoD + CoDz * (k - 1)
+                                            s = s + 1
+                                        End If
+                                        If maxY = 1 Then
+                                            PxL(s) = X(i)
+                                            PyL(s) = P2y
+                                            PzL(s) = StCoD + CoDz * (k - 1)
+                                            s = s + 1
+                                        End If
+                                    ElseIf P2x - X(i + 1) = 0 Then
                                         If minY = 1 Then
                                             PxL(s) = P1x
                                             PyL(s) = Y(j)
