@@ -188,7 +188,7 @@ Partial Public Class Form1
         Next j
         '壁面の色インデックス
         If DEMCk.Checked = True Then
-            For j = (Ny - 1) * (Nz - 1) + 1 To (Ny - 1) * (Nz - 1) + 1 + (Ny - 1)
+            For j = (Ny - 1) * (Nz - 1) + 1 To (Ny - 1) * (Nz - 1) + (Ny - 1)
                 PrintLine(FileNo, 0, ",", 0, ",", 0, ",", 0, ",", -1, ",")
             Next j
         End If
