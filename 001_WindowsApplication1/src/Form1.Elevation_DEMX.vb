@@ -18,6 +18,7 @@ Partial Public Class Form1
                 Exit For
             End If
         Next i
+        If i1 = 0 Then Exit Sub
         For j = 1 To Ny
             ' Linear interpolation of the surface height at the cut. For example, X(i1)=10,
             ' X(i2)=20 and a cut at 12.5 give a weight of 0.25 toward F2D(i2, j).
