@@ -248,7 +248,7 @@ Partial Public Class Form1
             Next
         Next
         If DEMCk.Checked = True Then
-            For i = (Nx - 1) * (Nz - 1) + 1 To (Nx - 1) * (Nz - 1) + 1 + (Nx - 1)
+            For i = (Nx - 1) * (Nz - 1) + 1 To (Nx - 1) * (Nz - 1) + (Nx - 1)
                 PrintLine(FileNo, 0, ",", 0, ",", 0, ",", 0, ",", -1, ",")
             Next
         End If
