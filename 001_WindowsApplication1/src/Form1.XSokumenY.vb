@@ -242,7 +242,7 @@ Partial Public Class Form1
 
         If DEMCk.Checked = True Then
             ' The surface strip is always black, and j is only a counter here.
-            For j = (Ny - iso + 1) * (Nz - 1) + 1 To (Ny - iso + 1) * (Nz - 1) + (Ny - iso + 2)
+            For j = (Ny - iso + 1) * (Nz - 1) + 1 To (Ny - iso + 1) * (Nz - 1) + (Ny - iso + 1)
                 PrintLine(FileNo, 0, ",", 0, ",", 0, ",", 0, ",", -1, ",")
             Next
         End If
