@@ -72,6 +72,7 @@ Partial Public Class Form1
         PrintLine(FileNo, "}")
         PrintLine(FileNo, "colorIndex[")
         For i = 1 To Nx
+            SurfaceCL = 0
             For k = 1 To Nz
                 ' 9*10^150 marks a missing estimate.
                 If F(i, jj, k) = 9 * 10 ^ 150 Then
@@ -149,7 +150,7 @@ Partial Public Class Form1
             Next
         Next
         If DEMCk.Checked = True Then
-            For i = (Nx - 1) * (Nz - 1) + 1 To (Nx - 1) * (Nz - 1) + 1 + (Nx - 1)
+            For i = (Nx - 1) * (Nz - 1) + 1 To (Nx - 1) * (Nz - 1) + (Nx - 1)
                 ' The closing quads are always painted black.
                 PrintLine(FileNo, 0, ",", 0, ",", 0, ",", 0, ",", -1, ",")
             Next
