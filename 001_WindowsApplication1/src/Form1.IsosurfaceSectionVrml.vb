@@ -42,6 +42,7 @@ Partial Public Class Form1
         ' θ and light trend in [0, 360) and φ and light dip in [-90, 90]. The empty test is needed
         ' because Val("") = 0 falls inside every range.
         Call SitenOK()
+        Me.Cursor = Cursors.Default
 
         If Val(θT.Text) < 0 Or 360 <= Val(θT.Text) Or θT.Text = "" Then
             Exit Sub
