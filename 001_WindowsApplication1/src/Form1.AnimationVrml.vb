@@ -21,7 +21,7 @@ Partial Public Class Form1
 
         ' DtT sets the time each surface stays shown and EDtT sets the time per key step. Both are
         ' needed to derive Change.
-        If DtT.Text = "" Or EDtT.Text = "" Then
+        If DtT.Text = "" OrElse EDtT.Text = "" OrElse Val(EDtT.Text) = 0 OrElse CLng(Val(DtT.Text) / Val(EDtT.Text)) < 1 Then
             low = MsgBox("等値面動画設定を正しく行ってください。")
             Exit Sub
         End If
@@ -42,16 +42,16 @@ Partial Public Class Form1
         '視点、 照射設定のチェック
         Call SitenOK()
         If Val(θT.Text) < 0 Or 360 <= Val(θT.Text) Or θT.Text = "" Then
-            Exit Sub
+            GoTo FIN
         End If
         If Val(φT.Text) < -90 Or 90 < Val(φT.Text) Or φT.Text = "" Then
-            Exit Sub
+            GoTo FIN
         End If
         If Val(LightTrendT.Text) < 0 Or 360 <= Val(LightTrendT.Text) Or LightTrendT.Text = "" Then
-            Exit Sub
+            GoTo FIN
         End If
         If Val(LightDipT.Text) < -90 Or 90 < Val(LightDipT.Text) Or LightDipT.Text = "" Then
-            Exit Sub
+            GoTo FIN
         End If
 
         SaveFileDialog1.InitialDirectory = ""
