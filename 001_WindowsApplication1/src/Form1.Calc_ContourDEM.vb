@@ -196,7 +196,7 @@ Partial Public Class Form1
                                             PzL(k) = ((F2D(i + 1, j) - F2D(i, j)) * (xc - X(i)) / (X(i + 1) - X(i)) + F2D(i, j))
                                             k = k + 1
                                         End If
-                                        If F2 = 1 Then
+                                        If F2 = 1 And (F1 + F4) < 2 Then
                                             PxL(k) = X(i)
                                             PyL(k) = yc
                                             PzL(k) = ((F2D(i, j + 1) - F2D(i, j)) * (yc - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i, j))
