@@ -172,7 +172,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub GroupBox11_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GroupBox11.MouseMove
-        Dim Graphics As System.Drawing.Graphics = GroupBox11.CreateGraphics()
         If e.Y <= 180 Then
             Label13.Visible = True
             Label14.Visible = False
@@ -194,7 +193,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub GroupBox11_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles GroupBox11.Paint
-        Dim Graphics As System.Drawing.Graphics = GroupBox11.CreateGraphics()
         Dim fontSample As New Font("Times New Roman", 9)
         ' The circle has centre (85, 85) and radius 35, the centre MouseMove uses.
         e.Graphics.DrawEllipse(Pens.Black, 50, 50, 70, 70)
@@ -240,6 +238,7 @@ Partial Public Class Form1
         e.Graphics.DrawString(s, fontSample, brushSample, 58, 330)
         e.Graphics.DrawLine(Pens.Black, 130, 275, 77, 328)
         e.Graphics.DrawLine(Pens.Black, 77, 328, 80, 318)
+        fontSample.Dispose()
     End Sub
 
     Private Sub TabPage4_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TabPage4.MouseMove
