@@ -371,6 +371,12 @@ sonomae:
     ''' &gt;= 2 and AAS, AB, AMU, ALM and SM sized to at least nn.
     ''' </summary>
     Private Sub PARPQ()
+        ' With two nodes both end rows are the same equation, so the equal-slope solution is taken.
+        If nn = 2 Then
+            SM(1) = SM(1) / (2.0# + AMU1)
+            SM(2) = SM(1)
+            Exit Sub
+        End If
         AB(1) = 2.0#
         AMU(1) = AMU1
         ALM(nn) = ALMN
