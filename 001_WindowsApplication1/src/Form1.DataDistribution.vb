@@ -284,6 +284,7 @@ Partial Public Class Form1
                 ' The first value is the colour count, followed by that many R, G, B triples from
                 ' 0 to 255; the arrays are filled from index 1.
                 FileOpen(15, OpenFileDialog1.FileName, OpenMode.Input)
+                Try
                 Input(15, ColorNo)
                 Label25.Text = ColorNo
                 ListBox2.Items.Clear()
@@ -304,8 +305,10 @@ Partial Public Class Form1
                     ListBox3.Items.Add(CoGF(i))
                     ListBox4.Items.Add(CoBF(i))
                 Next
+                Finally
                 Dim FileNoAry(0) As Integer '変数をすべて使用しないで自動的にWrite関連の命令後にClose 
                 FileNoAry(0) = 15 : FileClose(FileNoAry)
+                End Try
             End If
         End If
         If Form4.Visible = True Then
