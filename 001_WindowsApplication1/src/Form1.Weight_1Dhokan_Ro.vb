@@ -124,7 +124,7 @@ Partial Public Class Form1
                         Else
                             ' Slots 1..counter are left unused because those in-radius points are
                             ' already summed. Only points outside Ro fill slots id..MNP.
-                            id = counter + 1
+                            id = counter + 1 : Rmax = 0 : nmax = id
                             For n = 1 To idmax
                                 R = ((Xp(n) - X(i)) ^ 2 + (Yp(n) - Y(j)) ^ 2 + (Zp(n) - Z(k)) ^ 2) ^ 0.5
                                 If R > Ro Then
@@ -323,7 +323,7 @@ Partial Public Class Form1
                             Wm = (Rm ^ 2 + α ^ 2) ^ s
                             u = Xm - X(i) : v = Ym - Y(j) : t = Zm - Z(k)
                         Else
-                            id = counter + 1
+                            id = counter + 1 : Rmax = 0 : nmax = id
                             For n = 1 To idmax
                                 R = ((Xp(n) - X(i)) ^ 2 + (Yp(n) - Y(j)) ^ 2 + (Zp(n) - Z(k)) ^ 2) ^ 0.5
                                 If R > Ro Then
