@@ -35,12 +35,10 @@ Public Class Form4
         Button1.Top = PictureBox1.Height
 
         G.Clear(Color.White)
+        G.Dispose()
     End Sub
 
     Private Sub PictureBox1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
-        Dim G As Graphics
-        G = PictureBox1.CreateGraphics()
-
         ' Holds the colour band index for each face. Indices start at 1 and element 0 stays
         ' unused.
         Dim no(Val(Form1.FaceNT.Text)) As Long
@@ -84,7 +82,9 @@ Public Class Form4
                 p(2) = New Point(SX2, SY2)
                 p(3) = New Point(SX1, SY2)
                 With e.Graphics
-                    .FillPolygon(New SolidBrush(Color.FromArgb(CoRF(I) * 255, CoGF(I) * 255, CoBF(I) * 255)), p, System.Drawing.Drawing2D.FillMode.Alternate)
+                    Using Br As New SolidBrush(Color.FromArgb(CoRF(I) * 255, CoGF(I) * 255, CoBF(I) * 255))
+                        .FillPolygon(Br, p, System.Drawing.Drawing2D.FillMode.Alternate)
+                    End Using
                 End With
             Next
 
@@ -113,9 +113,11 @@ Public Class Form4
                 Stri = Sta + OX * (I - 1)
                 e.Graphics.DrawString(Stri, F1, Brushes.Black, SX1, SY1)
             Next
+            F1.Dispose()
 
         ElseIf Button1.Text = "もとの凡例に戻す" Then
             Dim no1 As Long
+            Sta = Val(Form1.StartT.Text)
             ' This is the width of one colour band in value units. For example, a range of 0 to
             ' 100 with 10 bands gives 10.
             OX = (Val(Form1.EndL.Text) - Val(Form1.StartT.Text)) / Val(Form1.Label25.Text)
