@@ -190,11 +190,11 @@ Partial Public Class Form1
                                 ' only if its other end lies below e, so a level that meets a node
                                 ' exactly is not placed on every edge through that node.
                                 If F(i, j, k) = e Then
-                                    F1 = F(i, j, k) + (Fmax - Fmin) * 0.000000000000001
+                                    F1 = F(i, j, k) + (Fmax - Fmin) * 0.0000000001
                                 End If
 
                                 If F(i + 1, j, k) = e Then
-                                    F2 = F(i + 1, j, k) + (Fmax - Fmin) * 0.000000000000001
+                                    F2 = F(i + 1, j, k) + (Fmax - Fmin) * 0.0000000001
                                 End If
 
                                 ' Either direction of crossing is accepted, whether the value
@@ -494,6 +494,7 @@ Partial Public Class Form1
                         Delta(ii, 2) = Pn(2)
                         Delta(ii, 3) = Pn(3)
                         ii = ii + 1
+                        PPN = 0
 
                     Else
 
