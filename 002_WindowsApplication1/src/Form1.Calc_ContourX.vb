@@ -27,8 +27,8 @@ Partial Public Class Form1
         For i = 1 To Nx '指定された断面の水量をQに代入する
             For j = 1 To Ny
                 ' 9.0E+150 is treated throughout as a no-data marker. If either bracketing layer
-                ' lacks data, the section point does too.
-                If F(i, j, ke) = 9.0E+150 Or F(i, j, kt) = 9.0E+150 Then
+                ' lacks data, or no layer brackets the depth, the section point does too.
+                If ke = 0 OrElse F(i, j, ke) = 9.0E+150 Or F(i, j, kt) = 9.0E+150 Then
                     Q(i, j) = 9.0E+150
                 Else
                     ' This is linear interpolation between layers kt and ke. For example, with F =
@@ -105,7 +105,7 @@ Partial Public Class Form1
     ''' stored.
     ''' </summary>
     Private Sub Calc_ContourX()
-        Dim x, y, y1 As Double
+        Dim x, yz, y1 As Double
         Dim c, d, e, f, g As Long
         Dim h, l, r, r1, na, nb As Double
         Dim nt, iq, cnt As Long
@@ -159,7 +159,7 @@ Partial Public Class Form1
                             End If
 
                             ' An edge lying flat at the level gives both of its corners as
-                            ' crossings. A later block may overwrite x, y, y1 or r1 set here.
+                            ' crossings. A later block may overwrite x, yz, y1 or r1 set here.
                             If Q(i + 1, j) - Q(i, j) = 0 And Q(i, j) = (r + CoDz * (nt - 1)) Then
                                 x = Y(i) : r1 = Z(j)
                             Else
@@ -177,17 +177,17 @@ Partial Public Class Form1
 
 
                             If Q(i, j + 1) - Q(i, j) = 0 And Q(i, j) = (r + CoDz * (nt - 1)) Then
-                                x = Y(i) : y = Z(j + 1)
+                                x = Y(i) : yz = Z(j + 1)
                             Else
                                 If (Q(i, j + 1) - r - CoDz * (nt - 1)) * (Q(i, j) - r - CoDz * (nt - 1)) <= 0 Then
-                                    y = (Z(j + 1) - Z(j)) * (r + CoDz * (nt - 1) - Q(i, j)) / (Q(i, j + 1) - Q(i, j)) + Z(j)
+                                    yz = (Z(j + 1) - Z(j)) * (r + CoDz * (nt - 1) - Q(i, j)) / (Q(i, j + 1) - Q(i, j)) + Z(j)
                                 Else
-                                    y = Zmin - 1
+                                    yz = Zmin - 1
                                 End If
                             End If
 
                             If Q(i + 1, j + 1) - Q(i, j + 1) = 0 And Q(i, j + 1) = (r + CoDz * (nt - 1)) Then
-                                y = Z(j + 1) : y1 = Y(i + 1)
+                                yz = Z(j + 1) : y1 = Y(i + 1)
                             Else
                                 If (Q(i + 1, j + 1) - r - CoDz * (nt - 1)) * (Q(i, j + 1) - r - CoDz * (nt - 1)) <= 0 Then
                                     y1 = (Y(i + 1) - Y(i)) * (r + CoDz * (nt - 1) - Q(i, j + 1)) / (Q(i + 1, j + 1) - Q(i, j + 1)) + Y(i)
@@ -214,7 +214,7 @@ Partial Public Class Form1
                             ' The inclusive and exclusive ends differ per edge so that a level
                             ' passing exactly through a corner is counted by exactly one edge: x
                             ' owns the lower-left corner, r1 the lower-right, y1 the upper-right
-                            ' and y the upper-left.
+                            ' and yz the upper-left.
                             If Y(i) <= x And x < Y(i + 1) Then
                                 d = d + 1
                             End If
@@ -223,7 +223,7 @@ Partial Public Class Form1
                                 f = f + 1
                             End If
 
-                            If Z(j) < y And y <= Z(j + 1) Then
+                            If Z(j) < yz And yz <= Z(j + 1) Then
                                 e = e + 1
                             End If
 
@@ -243,7 +243,7 @@ Partial Public Class Form1
                                     PxL(cnt) = y1 : PyL(cnt) = Z(j + 1) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                 End If
                                 If e = 1 Then
-                                    PxL(cnt) = Y(i) : PyL(cnt) = y : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
+                                    PxL(cnt) = Y(i) : PyL(cnt) = yz : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                 End If
                                 If g = 1 Then
                                     PxL(cnt) = Y(i + 1) : PyL(cnt) = r1 : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
@@ -254,38 +254,38 @@ Partial Public Class Form1
                                     PxL(cnt) = x : PyL(cnt) = Z(j) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     PxL(cnt) = y1 : PyL(cnt) = Z(j + 1) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
 
-                                ElseIf y = Z(j + 1) And r1 = Z(j) Then
-                                    PxL(cnt) = Y(i) : PyL(cnt) = y : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
+                                ElseIf yz = Z(j + 1) And r1 = Z(j) Then
+                                    PxL(cnt) = Y(i) : PyL(cnt) = yz : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     PxL(cnt) = Y(i + 1) : PyL(cnt) = r1 : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
 
                                 ElseIf r1 = Z(j) And y1 = Y(i + 1) Then
-                                    na = ((y1 - Y(i)) ^ 2 + (Z(j + 1) - y) ^ 2) ^ 0.5
-                                    nb = ((Y(i + 1) - Y(i)) ^ 2 + (r1 - y) ^ 2) ^ 0.5
+                                    na = ((y1 - Y(i)) ^ 2 + (Z(j + 1) - yz) ^ 2) ^ 0.5
+                                    nb = ((Y(i + 1) - Y(i)) ^ 2 + (r1 - yz) ^ 2) ^ 0.5
                                     If na >= nb Then
-                                        PxL(cnt) = Y(i) : PyL(cnt) = y : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
+                                        PxL(cnt) = Y(i) : PyL(cnt) = yz : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                         PxL(cnt) = y1 : PyL(cnt) = Z(j + 1) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
 
                                     ElseIf nb > na Then
-                                        PxL(cnt) = Y(i) : PyL(cnt) = y : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
+                                        PxL(cnt) = Y(i) : PyL(cnt) = yz : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                         PxL(cnt) = Y(i + 1) : PyL(cnt) = r1 : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     End If
 
-                                ElseIf y1 = Y(i + 1) And y = Z(j + 1) Then
+                                ElseIf y1 = Y(i + 1) And yz = Z(j + 1) Then
                                     na = ((y1 - x) ^ 2 + (Z(j + 1) - Z(j)) ^ 2) ^ 0.5
-                                    nb = ((Y(i) - x) ^ 2 + (y - Z(j)) ^ 2) ^ 0.5
+                                    nb = ((Y(i) - x) ^ 2 + (yz - Z(j)) ^ 2) ^ 0.5
                                     If na >= nb Then
                                         PxL(cnt) = y1 : PyL(cnt) = Z(j + 1) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                         PxL(cnt) = x : PyL(cnt) = Z(j) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     ElseIf nb > na Then
-                                        PxL(cnt) = Y(i) : PyL(cnt) = y : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
+                                        PxL(cnt) = Y(i) : PyL(cnt) = yz : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                         PxL(cnt) = x : PyL(cnt) = Z(j) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     End If
 
-                                ElseIf y = Z(j + 1) And x = Y(i) Then
-                                    na = ((Y(i) - Y(i + 1)) ^ 2 + (y - r1) ^ 2) ^ 0.5
+                                ElseIf yz = Z(j + 1) And x = Y(i) Then
+                                    na = ((Y(i) - Y(i + 1)) ^ 2 + (yz - r1) ^ 2) ^ 0.5
                                     nb = ((x - Y(i + 1)) ^ 2 + (Z(j) - r1) ^ 2) ^ 0.5
                                     If na >= nb Then
-                                        PxL(cnt) = Y(i) : PyL(cnt) = y : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
+                                        PxL(cnt) = Y(i) : PyL(cnt) = yz : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                         PxL(cnt) = Y(i + 1) : PyL(cnt) = r1 : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     ElseIf nb > na Then
                                         PxL(cnt) = x : PyL(cnt) = Z(j) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
@@ -308,8 +308,8 @@ Partial Public Class Form1
                                     If f = 1 And y1 <> Y(i + 1) Then
                                         PxL(cnt) = y1 : PyL(cnt) = Z(j + 1) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     End If
-                                    If e = 1 And y <> Z(j + 1) Then
-                                        PxL(cnt) = Y(i) : PyL(cnt) = y : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
+                                    If e = 1 And yz <> Z(j + 1) Then
+                                        PxL(cnt) = Y(i) : PyL(cnt) = yz : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     End If
                                     If g = 1 And r1 <> Z(j) Then
                                         PxL(cnt) = Y(i + 1) : PyL(cnt) = r1 : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
@@ -320,15 +320,15 @@ Partial Public Class Form1
                                 End If
 
                             ElseIf iq = 4 Then
-                                If ((x - Y(i)) ^ 2 + (y - Z(j)) ^ 2) ^ 0.5 <= ((x - Y(i + 1)) ^ 2 + (r1 - Z(j)) ^ 2) ^ 0.5 Then
+                                If ((x - Y(i)) ^ 2 + (yz - Z(j)) ^ 2) ^ 0.5 <= ((x - Y(i + 1)) ^ 2 + (r1 - Z(j)) ^ 2) ^ 0.5 Then
                                     PxL(cnt) = x : PyL(cnt) = Z(j) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
-                                    PxL(cnt) = Y(i) : PyL(cnt) = y : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
+                                    PxL(cnt) = Y(i) : PyL(cnt) = yz : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     PxL(cnt) = y1 : PyL(cnt) = Z(j + 1) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     PxL(cnt) = Y(i + 1) : PyL(cnt) = r1 : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                 Else
                                     PxL(cnt) = x : PyL(cnt) = Z(j) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     PxL(cnt) = Y(i + 1) : PyL(cnt) = r1 : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
-                                    PxL(cnt) = Y(i) : PyL(cnt) = y : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
+                                    PxL(cnt) = Y(i) : PyL(cnt) = yz : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                     PxL(cnt) = y1 : PyL(cnt) = Z(j + 1) : PzL(cnt) = r + CoDz * (nt - 1) : cnt = cnt + 1
                                 End If
                             End If
