@@ -14,6 +14,7 @@ Partial Public Class Form1
         Form2.ProgressBar1.Visible = True  'プログレスバーの表示
 
         Dim Lev As Long, N3 As Long, K As Long, S As Long, Nt As Long, Lx As Long, PointCnt As Long, EndV As Double
+        Dim LevN As Long
         Dim Ly As Double, StartV As Double
         Dim L1 As Double, L2 As Double
         Dim aa As Double
@@ -31,13 +32,14 @@ Partial Public Class Form1
         CoDz = Val(IntervalT.Text)
         ' N3 is the number of levels to trace.
         N3 = Val(FaceNT.Text)  '要素数
+        LevN = N3
 
 
         ' Cell (i, j) uses corners (i, j), (i + 1, j), (i + 1, j + 1) and (i, j + 1). X, Y, Q and
         ' F2D must therefore cover indices 1 to Nx and 1 to Ny.
         For i = 1 To Nx - 1
             For j = 1 To Ny - 1
-                For Lev = 1 To N3 '等高線を作る
+                For Lev = 1 To LevN '等高線を作る
                     nn = 0
                     ' A cell with any corner equal to 9 * 10 ^ 150 yields no points for any level.
                     If Q(i, j) = 9 * 10 ^ 150 Then nn = 100
@@ -159,10 +161,10 @@ Partial Public Class Form1
                                         L2 = ((X(i) - xSW) ^ 2 + (yNE - Y(j)) ^ 2) ^ 0.5
                                         If L1 >= L2 Then
                                             PxL(PointCnt) = ySE : PyL(PointCnt) = Y(j + 1) : PzL(PointCnt) = F2D(i + 1, j + 1) : PointCnt = PointCnt + 1
-                                            PxL(PointCnt) = xSW : PyL(PointCnt) = Y(j) : PzL(PointCnt) = (F2D(i, j + 1) - F2D(i, j)) * (yNE - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i, j) : PointCnt = PointCnt + 1
+                                            PxL(PointCnt) = xSW : PyL(PointCnt) = Y(j) : PzL(PointCnt) = (F2D(i + 1, j) - F2D(i, j)) * (xSW - X(i)) / (X(i + 1) - X(i)) + F2D(i, j) : PointCnt = PointCnt + 1
                                         ElseIf L2 > L1 Then
                                             PxL(PointCnt) = X(i) : PyL(PointCnt) = yNE : PzL(PointCnt) = F2D(i, j + 1) : PointCnt = PointCnt + 1
-                                            PxL(PointCnt) = xSW : PyL(PointCnt) = Y(j) : PzL(PointCnt) = (F2D(i, j + 1) - F2D(i, j)) * (yNE - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i, j) : PointCnt = PointCnt + 1
+                                            PxL(PointCnt) = xSW : PyL(PointCnt) = Y(j) : PzL(PointCnt) = (F2D(i + 1, j) - F2D(i, j)) * (xSW - X(i)) / (X(i + 1) - X(i)) + F2D(i, j) : PointCnt = PointCnt + 1
 
                                         End If
                                     ElseIf yNE = Y(j + 1) And xSW = X(i) Then
