@@ -71,13 +71,13 @@ Partial Public Class Form1
             w = b(1)
             b(1) = b(ip)
             b(ip) = w
-            If Math.Abs(a(1, 1)) = 0 Then
-                ' A singular system is flagged by a(nn, nn) = 1 and b(nn) = 9.0E+150, the same
-                ' value used for missing grid data.
-                a(nn, nn) = 1
-                b(nn) = 9.0E+150
-                Exit Sub
-            End If
+        End If
+        If Math.Abs(a(1, 1)) = 0 Then
+            ' A singular system is flagged by a(nn, nn) = 1 and b(nn) = 9.0E+150, the same
+            ' value used for missing grid data.
+            a(nn, nn) = 1
+            b(nn) = 9.0E+150
+            Exit Sub
         End If
 
         For KI = 1 To nn - 1
