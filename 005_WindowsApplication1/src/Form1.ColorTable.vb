@@ -40,7 +40,9 @@ Partial Public Class Form1
             Pts(3) = New Point(yb, yUp)
             ' Each table is read at indices 1 to 155 only, so it needs at least 156 entries.
             ' Values are fractions in 0 to 1, because FromArgb rejects channels outside 0 to 255.
-            myGraphics.FillPolygon(New SolidBrush(Color.FromArgb(CoRF(i) * 255, CoGF(i) * 255, CoBF(i) * 255)), Pts, FillMode.Alternate)
+            Using bandBrush As New SolidBrush(Color.FromArgb(CoRF(i) * 255, CoGF(i) * 255, CoBF(i) * 255))
+                myGraphics.FillPolygon(bandBrush, Pts, FillMode.Alternate)
+            End Using
         Next i
         myFont = New Font("Times New Roman", 10)
         ' A value of 1 gives every label the value Sta.
@@ -61,6 +63,8 @@ Partial Public Class Form1
             yb = 60
             myGraphics.DrawString(CStr(temp), myFont, Brushes.Black, yb, yUp)
         Next
+        myFont.Dispose()
+        myGraphics.Dispose()
     End Sub
 
     
