@@ -27,6 +27,9 @@ Partial Public Class Form1
 
         FileNo = 7
         Ltmp = Val(DtT.Text)
+        If Val(EDtT.Text) <= 0 OrElse Math.Round(Ltmp / Val(EDtT.Text)) < 1 Then
+            Exit Sub
+        End If
         ' NS is a Long, so the ratio is rounded to a whole number of steps. The defaults DtT 3 and
         ' EDtT 0.5 give NS = 6.
         NS = Ltmp / Val(EDtT.Text) '秒
