@@ -200,16 +200,20 @@ Partial Public Class Form1
         Dim ay2 As Double
         Dim ack2 As String
 
-        ' An empty field only shows a message. The method goes on, and Val reads the empty text as
-        ' 0, which passes the range checks.
+        ' An empty field shows a message and stops the method.
         If θT.Text = "" Or φT.Text = "" Or RT.Text = "" Then
             Dim ack As String
             ack = "" & MsgBox("視点設定を正しく行ってください。", MsgBoxStyle.OkOnly)
+            Exit Sub
             '画面上ではそのまま回転(180-θ,φ), (視線方向，視線伏角をそのまま)6/25-------------
         End If
 
-        ' If θ is out of range, nothing has changed yet. If φ fails below, θc and the centre are
-        ' already updated but the camera is not.
+        ' Both θ and φ are checked before anything changes.
+        If Not (-90 <= Val(φT.Text) And Val(φT.Text) <= 90) Then
+            ack2 = "" & MsgBox("視点伏角は-90以上90以下の数値を入力してください。", MsgBoxStyle.OkOnly)
+            Exit Sub
+        End If
+
         If 0 <= Val(θT.Text) And Val(θT.Text) < 360 Then
             θc = 180 - Val(θT.Text) 'プログラム上θは反時計回りを前提に設定されているため--
             ' The centre is the midpoint of the box, scaled per axis and rotated about z by -θc
@@ -387,6 +391,7 @@ Partial Public Class Form1
             ' gives 90, left gives 0, and (77,328) gives 45.
             Label14.Text = "" & Int(Math.Acos((-75 * (e.Y - 275)) / (75 * ((e.X - 130) ^ 2 + (e.Y - 275) ^ 2) ^ 0.5)) * 180 / Math.PI - 90)
         End If
+        gra.Dispose()
     End Sub
 
     Private Sub GroupBox11_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles GroupBox11.Paint
@@ -442,6 +447,8 @@ Partial Public Class Form1
         e.Graphics.DrawLine(Pens.Black, 130, 275, 77, 328)
         e.Graphics.DrawLine(Pens.Black, 77, 328, 80, 318)
 
+        myfont.Dispose()
+        gra.Dispose()
     End Sub
 
 
