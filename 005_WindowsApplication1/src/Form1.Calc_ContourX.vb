@@ -117,7 +117,7 @@ Partial Public Class Form1
         Form2.Visible = True
         Form2.ProgressBar1.Visible = True
         Dim SN, ENN, SPL As Long
-        Dim CLV As Long
+        Dim CLV As Double
         Dim MaxV, MinV As Double
         Dim n As Long
 
@@ -162,7 +162,7 @@ Partial Public Class Form1
                         If ((Q(i, j) - Q(i, j + 1)) = 0) And ((Q(i, j) - Q(i + 1, j)) = 0) And ((Q(i + 1, j) - Q(i + 1, j + 1)) = 0) Then
 
 
-                        ElseIf (Q(i, j) - Q(i + 1, j)) = 0 Then
+                        ElseIf (Q(i, j) - Q(i + 1, j)) = 0 And (Q(i, j) - (CLV + CoDz * (n - 1))) = 0 Then
                             If (Q(i, j) - (CLV + CoDz * (n - 1))) = 0 Then
                                 ' PxL, PyL and PzL are not resized here, so they must already have
                                 ' room for every point written.
@@ -176,7 +176,7 @@ Partial Public Class Form1
                                 PzL(SPL) = CLV + CoDz * (n - 1)
                                 SPL = SPL + 1
                             End If
-                        ElseIf (Q(i, j) - Q(i, j + 1)) = 0 Then
+                        ElseIf (Q(i, j) - Q(i, j + 1)) = 0 And (Q(i, j) - (CLV + CoDz * (n - 1))) = 0 Then
                             If (Q(i, j) - (CLV + CoDz * (n - 1))) = 0 Then
                                 PxL(SPL) = Y(i)
                                 PyL(SPL) = Z(j)
@@ -188,7 +188,7 @@ Partial Public Class Form1
                                 PzL(SPL) = CLV + CoDz * (n - 1)
                                 SPL = SPL + 1
                             End If
-                        ElseIf (Q(i, j + 1) - Q(i + 1, j + 1)) = 0 Then
+                        ElseIf (Q(i, j + 1) - Q(i + 1, j + 1)) = 0 And (Q(i, j + 1) - (CLV + CoDz * (n - 1))) = 0 Then
                             If (Q(i, j + 1) - (CLV + CoDz * (n - 1))) = 0 Then
                                 PxL(SPL) = Y(i)
                                 PyL(SPL) = Z(j + 1)
@@ -200,7 +200,7 @@ Partial Public Class Form1
                                 PzL(SPL) = CLV + CoDz * (n - 1)
                                 SPL = SPL + 1
                             End If
-                        ElseIf (Q(i + 1, j) - Q(i + 1, j + 1)) = 0 Then
+                        ElseIf (Q(i + 1, j) - Q(i + 1, j + 1)) = 0 And (Q(i + 1, j) - (CLV + CoDz * (n - 1))) = 0 Then
                             If (Q(i + 1, j) - (CLV + CoDz * (n - 1))) = 0 Then
                                 PxL(SPL) = Y(i + 1)
                                 PyL(SPL) = Z(j)
@@ -215,8 +215,9 @@ Partial Public Class Form1
                         Else
                             Dim a, b, c, d As Double
                             Dim KA, KB, KC, KD As Long
-                            ' To get here, no edge has equal end values, so none of these four
-                            ' divisions is by zero. a lies on the Z(j) edge, b on the Y(i) edge, c
+                            ' To get here, no edge with equal end values lies on the level, so a
+                            ' division by zero gives an infinite value that the range checks below
+                            ' leave out. a lies on the Z(j) edge, b on the Y(i) edge, c
                             ' on the Z(j+1) edge and d on the Y(i+1) edge.
                             a = (Y(i + 1) - Y(i)) * (CLV + CoDz * (n - 1) - Q(i, j)) / (Q(i + 1, j) - Q(i, j)) + Y(i)
                             b = (Z(j + 1) - Z(j)) * (CLV + CoDz * (n - 1) - Q(i, j)) / (Q(i, j + 1) - Q(i, j)) + Z(j)
@@ -272,8 +273,11 @@ Partial Public Class Form1
                                 End If
                             ElseIf W = 3 Then
                                 ' Three hits occur when the level passes through a corner. The hit
-                                ' at Y(i) is left out and the remaining hits are written.
-                                If (a - Y(i)) = 0 Then
+                                ' at that corner is left out and the remaining hits are written.
+                                If (a - Y(i)) = 0 Or (Q(i + 1, j) - (CLV + CoDz * (n - 1))) = 0 Then
+                                    If (Q(i + 1, j) - (CLV + CoDz * (n - 1))) = 0 Then
+                                        KD = 0
+                                    End If
                                     If KC = 1 Then
                                         PxL(SPL) = c
                                         PyL(SPL) = Z(j + 1)
@@ -292,7 +296,10 @@ Partial Public Class Form1
                                         PzL(SPL) = CLV + CoDz * (n - 1)
                                         SPL = SPL + 1
                                     End If
-                                ElseIf (c - Y(i)) = 0 Then
+                                ElseIf (Q(i + 1, j + 1) - (CLV + CoDz * (n - 1))) = 0 Or (Q(i, j + 1) - (CLV + CoDz * (n - 1))) = 0 Then
+                                    If (Q(i, j + 1) - (CLV + CoDz * (n - 1))) = 0 Then
+                                        KB = 0
+                                    End If
                                     If KA = 1 Then
                                         PxL(SPL) = a
                                         PyL(SPL) = Z(j)
