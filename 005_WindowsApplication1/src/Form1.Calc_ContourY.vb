@@ -148,8 +148,8 @@ Partial Public Class Form1
                                                             If s = 1 Then
                                                                 PxL(u) = pLx1 : PyL(u) = Z(j) : PzL(u) = StartT + CoDz * (lv - 1) : u = u + 1
                                                             End If
-                                                            If t = 1 Then
-                                                                PxL(u) = X(i) : PyL(u) = pLy1 : PzL(u) = StartT + CoDz * (lv - 1) : u = u + 1
+                                                            If m = 1 Then
+                                                                PxL(u) = pLx2 : PyL(u) = Z(j + 1) : PzL(u) = StartT + CoDz * (lv - 1) : u = u + 1
                                                             End If
                                                             If n = 1 Then
                                                                 PxL(u) = X(i + 1) : PyL(u) = pLy2 : PzL(u) = StartT + CoDz * (lv - 1) : u = u + 1
@@ -314,8 +314,8 @@ Partial Public Class Form1
                                                             If s = 1 Then
                                                                 PxL(u) = pLx1 : PyL(u) = Y(j) : PzL(u) = StartT + CoDz * (lv - 1) : u = u + 1
                                                             End If
-                                                            If t = 1 Then
-                                                                PxL(u) = X(i) : PyL(u) = pLy1 : PzL(u) = StartT + CoDz * (lv - 1) : u = u + 1
+                                                            If m = 1 Then
+                                                                PxL(u) = pLx2 : PyL(u) = Y(j + 1) : PzL(u) = StartT + CoDz * (lv - 1) : u = u + 1
                                                             End If
                                                             If n = 1 Then
                                                                 PxL(u) = X(i + 1) : PyL(u) = pLy2 : PzL(u) = StartT + CoDz * (lv - 1) : u = u + 1
