@@ -33,6 +33,7 @@ Partial Public Class Form1
         iso = j2
         For i = 1 To Nx
             If DEMCk.Checked = True Then
+                Temp = 9.0E+150
                 ' Ground elevation interpolated along Y. Example: F2D values 100 and 110 at Y 0
                 ' and 10, with section at 4, give 104.
                 Z2D(i) = (F2D(i, j2) - F2D(i, j1)) * (Val(DanmenT.Text) - Y(j1)) / (Y(j2) - Y(j1)) + F2D(i, j1)

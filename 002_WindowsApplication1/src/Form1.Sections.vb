@@ -319,6 +319,7 @@ Partial Public Class Form1
         iso = PN2
         For j = 1 To Ny
             If DEMCk.Checked Then
+                Z1 = 9.0E+150
                 ' Ground height is interpolated linearly between the two bracketing columns.
                 ' Example: 10 and 20 with the position a quarter of the way across gives 12.5.
                 Z2D(j) = (F2D(PN2, j) - F2D(PN1, j)) * (Val(DanmenT.Text) - X(PN1)) / (X(PN2) - X(PN1)) + F2D(PN1, j)
@@ -406,6 +407,7 @@ Partial Public Class Form1
         iso = PN2
         For i = 1 To Nx
             If DEMCk.Checked Then
+                Z1 = 9.0E+150
                 Z2D(i) = (F2D(i, PN2) - F2D(i, PN1)) * (Val(DanmenT.Text) - Y(PN1)) / (Y(PN2) - Y(PN1)) + F2D(i, PN1)
             End If
             For k = 1 To Nz
