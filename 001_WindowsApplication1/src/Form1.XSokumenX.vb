@@ -73,6 +73,7 @@ Partial Public Class Form1
         'The "colorIndex[]" field specifies
         PrintLine(FileNo, "colorIndex[")
         For j = 1 To Ny
+            Cb = 0
             For k = 1 To Nz
                 'セル情報の格納
                 If F(ii, j, k) = 9.0E+150 Then

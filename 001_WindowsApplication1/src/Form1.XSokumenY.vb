@@ -160,6 +160,7 @@ Partial Public Class Form1
 
         '****断面のすべてのコンターを求める****
         For j = iso To Ny
+            min = 0
             For k = 1 To Nz
                 If F(ii, j, k) = 9 * 10 ^ 150 Then
                     CLF(j, k) = 0

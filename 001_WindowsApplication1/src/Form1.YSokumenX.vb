@@ -148,6 +148,7 @@ Partial Public Class Form1
         Next
 
         For i = iso To Nx
+            prevCl = 0
             For k = 1 To Nz
                 If F(i, jj, k) = 9.0E+150 Then
                     CLF(i, k) = 0
