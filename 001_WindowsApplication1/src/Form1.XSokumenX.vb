@@ -140,7 +140,7 @@ Partial Public Class Form1
         Next j
         '計算領域内のコンターカラー出力
         If DEMCk.Checked = True Then
-            For j = (Ny - 1) * (Nz - 1) + 1 To (Ny - 1) * (Nz - 1) + 1 + (Ny - 1)
+            For j = (Ny - 1) * (Nz - 1) + 1 To (Ny - 1) * (Nz - 1) + (Ny - 1)
                 PrintLine(FileNo, 0, ",", 0, ",", 0, ",", 0, ",", -1, ",")
             Next j
         End If

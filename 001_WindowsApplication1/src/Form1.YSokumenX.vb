@@ -228,7 +228,7 @@ Partial Public Class Form1
 
         If DEMCk.Checked Then
             ' Faces along the terrain edge get colour 0.
-            For i = (Nx - iso + 1) * (Nz - 1) + 1 To (Nx - iso + 1) * (Nz - 1) + Nx - iso + 2
+            For i = (Nx - iso + 1) * (Nz - 1) + 1 To (Nx - iso + 1) * (Nz - 1) + Nx - iso + 1
                 PrintLine(FileNo, 0, ",", 0, ",", 0, ",", 0, ",", -1, ",")
             Next
         End If
