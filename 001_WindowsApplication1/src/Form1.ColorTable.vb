@@ -32,7 +32,9 @@ Partial Public Class Form1
             myPoints(3) = New Point(StartX, StartY)
             ' Colour components are expected between 0 and 1, because FromArgb rejects values
             ' outside 0 to 255 after scaling. The arrays are read from index 1 to ColorNo.
-            g.FillPolygon(New SolidBrush(System.Drawing.Color.FromArgb(CoRF(i) * 255, CoGF(i) * 255, CoBF(i) * 255)), myPoints, Drawing2D.FillMode.Alternate)
+            Using Br As New SolidBrush(System.Drawing.Color.FromArgb(CoRF(i) * 255, CoGF(i) * 255, CoBF(i) * 255))
+                g.FillPolygon(Br, myPoints, Drawing2D.FillMode.Alternate)
+            End Using
         Next i
         Dim fnt As New Font("Times New Roman", 10)
         Dim DH, TK As Double
@@ -56,6 +58,8 @@ Partial Public Class Form1
 
             g.DrawString(DH, fnt, Brushes.Black, StartX, EndY)
         Next i
+        fnt.Dispose()
+        g.Dispose()
     End Sub
 
     Private Sub CheckBox1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox1.CheckedChanged

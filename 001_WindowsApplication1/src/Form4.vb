@@ -162,7 +162,9 @@ Public Class Form4
                     Dim no2 As Long
                     no2 = no(I)
                     With e.Graphics
-                        .FillPolygon(New SolidBrush(Color.FromArgb(CoRF(no2) * 255, CoGF(no2) * 255, CoBF(no2) * 255)), p, System.Drawing.Drawing2D.FillMode.Alternate)
+                        Using Br As New SolidBrush(Color.FromArgb(CoRF(no2) * 255, CoGF(no2) * 255, CoBF(no2) * 255))
+                            .FillPolygon(Br, p, System.Drawing.Drawing2D.FillMode.Alternate)
+                        End Using
                     End With
                 Next
             ElseIf Form1.TouchiVC.Checked = True Then
@@ -198,7 +200,9 @@ Public Class Form4
                 p(3) = New Point(SX1, SY2)
                 no1 = no(1)
                 With e.Graphics
-                    .FillPolygon(New SolidBrush(Color.FromArgb(CoRF(no1) * 255, CoGF(no1) * 255, CoBF(no1) * 255)), p, System.Drawing.Drawing2D.FillMode.Alternate)
+                    Using Br As New SolidBrush(Color.FromArgb(CoRF(no1) * 255, CoGF(no1) * 255, CoBF(no1) * 255))
+                        .FillPolygon(Br, p, System.Drawing.Drawing2D.FillMode.Alternate)
+                    End Using
                 End With
             End If
 
@@ -214,6 +218,7 @@ Public Class Form4
                 SY1 = (Val(PictureBox1.Height) - 20 - 5 + 15) / 2
                 Stri = Val(Form1.TouchiVT.Text)
                 e.Graphics.DrawString(Stri, F2, Brushes.Black, SX1, SY1)
+                F2.Dispose()
             Else
                 Dim F2 As Font = New Font("Times New Roman", 10)
                 Dim Stri As Double
@@ -238,6 +243,7 @@ Public Class Form4
                     Stri = Sta + OX * (I - 1)
                     e.Graphics.DrawString(Stri, F2, Brushes.Black, SX1, SY1)
                 Next
+                F2.Dispose()
             End If
         End If
     End Sub
