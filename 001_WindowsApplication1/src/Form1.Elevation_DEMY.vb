@@ -25,6 +25,7 @@ Partial Public Class Form1
                 Exit For
             End If
         Next
+        If Js = 0 Then Exit Sub
         For i = 1 To Nx
             'ジオイド(標高Z2D(i))
             Z2D(i) = (F2D(i, Je) - F2D(i, Js)) * (Val(DanmenT.Text) - Y(Js)) / (Y(Je) - Y(Js)) + F2D(i, Js)
