@@ -373,7 +373,7 @@ Partial Public Class Form1
                             ' keeps counting from the in-radius total. Example: MNP = 10 with 4
                             ' samples within Ro gives id = 5 and six outside samples, 10 in all
                             ' including the nearest held apart.
-                            id = cnt + 1
+                            id = cnt + 1 : lmax = 0 : longmax = id
 
                             For n = 1 To idmax
 
