@@ -44,14 +44,14 @@ Partial Public Class Form1
             f = b(1)
             b(1) = b(p)
             b(p) = f
-            ' A zero pivot after the swap means column 1 is all zero. The system is flagged
-            ' singular by setting a(nn,nn)=1 and b(nn)=9E+150, the value Point_Calc treats as
-            ' missing data.
-            If Math.Abs(a(1, 1)) = 0 Then
-                a(nn, nn) = 1
-                b(nn) = 9.0E+150
-                Exit Sub
-            End If
+        End If
+        ' A zero pivot after the search means column 1 is all zero. The system is flagged
+        ' singular by setting a(nn,nn)=1 and b(nn)=9E+150, the value Point_Calc treats as
+        ' missing data.
+        If Math.Abs(a(1, 1)) = 0 Then
+            a(nn, nn) = 1
+            b(nn) = 9.0E+150
+            Exit Sub
         End If
         '前進消去
         For ii = 1 To nn - 1
