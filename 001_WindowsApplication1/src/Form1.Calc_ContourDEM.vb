@@ -167,9 +167,8 @@ Partial Public Class Form1
                                         k = k + 1
                                     End If
                                 ElseIf Num2 = 3 Then
-                                    ' With three crossings, points are kept only when xc or D1
-                                    ' falls on X(i). Otherwise the cell adds nothing for this
-                                    ' level.
+                                    ' With three crossings the level passes a corner, and the
+                                    ' point counted there is dropped.
                                     If (xc - X(i)) = 0 Then
                                         If F3 = 1 Then
                                             PxL(k) = D1
@@ -197,6 +196,44 @@ Partial Public Class Form1
                                             k = k + 1
                                         End If
                                         If F2 = 1 And (F1 + F4) < 2 Then
+                                            PxL(k) = X(i)
+                                            PyL(k) = yc
+                                            PzL(k) = ((F2D(i, j + 1) - F2D(i, j)) * (yc - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i, j))
+                                            k = k + 1
+                                        End If
+                                        If F4 = 1 Then
+                                            PxL(k) = X(i + 1)
+                                            PyL(k) = D2
+                                            PzL(k) = ((F2D(i + 1, j + 1) - F2D(i + 1, j)) * (D2 - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i + 1, j))
+                                            k = k + 1
+                                        End If
+                                    ElseIf (D2 - Y(j)) = 0 Then
+                                        If F1 = 1 Then
+                                            PxL(k) = xc
+                                            PyL(k) = Y(j)
+                                            PzL(k) = ((F2D(i + 1, j) - F2D(i, j)) * (xc - X(i)) / (X(i + 1) - X(i)) + F2D(i, j))
+                                            k = k + 1
+                                        End If
+                                        If F3 = 1 Then
+                                            PxL(k) = D1
+                                            PyL(k) = Y(j + 1)
+                                            PzL(k) = ((F2D(i + 1, j + 1) - F2D(i, j + 1)) * (D1 - X(i)) / (X(i + 1) - X(i)) + F2D(i, j + 1))
+                                            k = k + 1
+                                        End If
+                                        If F2 = 1 Then
+                                            PxL(k) = X(i)
+                                            PyL(k) = yc
+                                            PzL(k) = ((F2D(i, j + 1) - F2D(i, j)) * (yc - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i, j))
+                                            k = k + 1
+                                        End If
+                                    ElseIf (D1 - X(i + 1)) = 0 Then
+                                        If F1 = 1 Then
+                                            PxL(k) = xc
+                                            PyL(k) = Y(j)
+                                            PzL(k) = ((F2D(i + 1, j) - F2D(i, j)) * (xc - X(i)) / (X(i + 1) - X(i)) + F2D(i, j))
+                                            k = k + 1
+                                        End If
+                                        If F2 = 1 Then
                                             PxL(k) = X(i)
                                             PyL(k) = yc
                                             PzL(k) = ((F2D(i, j + 1) - F2D(i, j)) * (yc - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i, j))

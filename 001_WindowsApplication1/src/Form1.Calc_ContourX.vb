@@ -332,6 +332,8 @@ skip:
                                         Umax = Umax + 1
                                     End If
                                 ElseIf pq = 3 Then
+                                    ' The level passes a corner, and the point counted there is
+                                    ' dropped.
                                     If tx1 - Y(i) = 0 Then
                                         If A = 1 Then
                                             PxL(Umax) = tx2
@@ -352,6 +354,44 @@ skip:
                                             Umax = Umax + 1
                                         End If
                                     ElseIf tx2 - Y(i) = 0 Then
+                                        If pq1 = 1 Then
+                                            PxL(Umax) = tx1
+                                            PyL(Umax) = Z(j)
+                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
+                                            Umax = Umax + 1
+                                        End If
+                                        If A = 1 Then
+                                            PxL(Umax) = tx2
+                                            PyL(Umax) = Z(j + 1)
+                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
+                                            Umax = Umax + 1
+                                        End If
+                                        If B = 1 Then
+                                            PxL(Umax) = Y(i + 1)
+                                            PyL(Umax) = ty2
+                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
+                                            Umax = Umax + 1
+                                        End If
+                                    ElseIf ty2 - Z(j) = 0 Then
+                                        If pq1 = 1 Then
+                                            PxL(Umax) = tx1
+                                            PyL(Umax) = Z(j)
+                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
+                                            Umax = Umax + 1
+                                        End If
+                                        If A = 1 Then
+                                            PxL(Umax) = tx2
+                                            PyL(Umax) = Z(j + 1)
+                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
+                                            Umax = Umax + 1
+                                        End If
+                                        If pq2 = 1 Then
+                                            PxL(Umax) = Y(i)
+                                            PyL(Umax) = ty1
+                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
+                                            Umax = Umax + 1
+                                        End If
+                                    ElseIf tx2 - Y(i + 1) = 0 Then
                                         If pq1 = 1 Then
                                             PxL(Umax) = tx1
                                             PyL(Umax) = Z(j)

@@ -164,10 +164,10 @@ Partial Public Class Form1
                                         CreatePointCount = CreatePointCount + 1
                                     End If
                                 ElseIf RecordCount = 3 Then
-                                    ' With 3 edges, only two cases emit points. When r lies on the
-                                    ' left corner, the bottom point is dropped. When rrr equals
-                                    ' X(i), the left point is dropped. Any
-                                    ' other three-edge case emits nothing.
+                                    ' With 3 edges the level passes a corner, and the point counted
+                                    ' there is dropped: the bottom one when r lies on the left
+                                    ' corner, the left one when rrr equals X(i), the right one when
+                                    ' ttt equals Z(j) and the top one when rrr equals X(i + 1).
                                     If r - X(i) = 0 Then
                                         If tt = 1 Then
                                             PxL(CreatePointCount) = rrr : PyL(CreatePointCount) = Z(j + 1) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
@@ -188,6 +188,32 @@ Partial Public Class Form1
                                         End If
                                         If tt = 1 Then
                                             PxL(CreatePointCount) = rrr : PyL(CreatePointCount) = Z(j + 1) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
+                                            CreatePointCount = CreatePointCount + 1
+                                        End If
+                                        If ww = 1 Then
+                                            PxL(CreatePointCount) = X(i + 1) : PyL(CreatePointCount) = ttt : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
+                                            CreatePointCount = CreatePointCount + 1
+                                        End If
+                                    ElseIf ttt - Z(j) = 0 Then
+                                        If w = 1 Then
+                                            PxL(CreatePointCount) = (r) : PyL(CreatePointCount) = Z(j) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
+                                            CreatePointCount = CreatePointCount + 1
+                                        End If
+                                        If tt = 1 Then
+                                            PxL(CreatePointCount) = rrr : PyL(CreatePointCount) = Z(j + 1) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
+                                            CreatePointCount = CreatePointCount + 1
+                                        End If
+                                        If t = 1 Then
+                                            PxL(CreatePointCount) = X(i) : PyL(CreatePointCount) = rr : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
+                                            CreatePointCount = CreatePointCount + 1
+                                        End If
+                                    ElseIf rrr - X(i + 1) = 0 Then
+                                        If w = 1 Then
+                                            PxL(CreatePointCount) = (r) : PyL(CreatePointCount) = Z(j) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
+                                            CreatePointCount = CreatePointCount + 1
+                                        End If
+                                        If t = 1 Then
+                                            PxL(CreatePointCount) = X(i) : PyL(CreatePointCount) = rr : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
                                             CreatePointCount = CreatePointCount + 1
                                         End If
                                         If ww = 1 Then
