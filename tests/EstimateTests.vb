@@ -253,6 +253,12 @@ Public Class EstimateTests
                   ' The gradient (1, 2, 3) squared over the 10 x 10 x 10 box, and no curvature.
                   Assert.Equal(14000, Val(f.J1L.Text), 3)
                   Assert.Equal(0, Val(f.J2L.Text), 3)
+                  ' Two nodes along x still give the splines' slopes.
+                  Press(f.Button3)
+                  f.NxT.Text = "2"
+                  Estimate(f)
+                  Assert.InRange(CDbl(f.ErrorMinL.Text), 0, 0.000001)
+                  Assert.Equal(14000, CDbl(f.J1L.Text), 3)
               End Sub)
     End Sub
 

@@ -131,6 +131,15 @@ Public Class GridFileTests
                           Assert.InRange(side(q + 2), 0, (side(q) + side(q + 1)) / 4 + 0.000000001)
                       Next
                   Next
+                  ' X and Y cuts with their sides give one colour group for each face.
+                  f.ConCk.Checked = False
+                  For Each cut In {f.XOP, f.YOP}
+                      cut.Checked = True
+                      f.DanmenT.Text = "5"
+                      For Each shape In Saved(f.Button10).Split({"geometry IndexedFaceSet"}, StringSplitOptions.None).Skip(1)
+                          Assert.Equal(Lists(shape, "coordIndex")(0).Count(Function(v) v = -1), Lists(shape, "colorIndex")(0).Count(Function(v) v = -1))
+                      Next
+                  Next
               End Sub)
     End Sub
 End Class

@@ -140,6 +140,22 @@ Public Class VrmlTests
                       Dim value = Linear(contour(q), contour(q + 1), contour(q + 2))
                       Assert.Contains(Math.Round(value, 6), {1.0, 17, 33, 49, 65})
                   Next
+                  ' One cell whose level 1 runs through its top-left, then its bottom-right corner
+                  ' and crosses two other edges: one segment, without the corner point.
+                  For Each cut In {f.XOP, f.YOP, f.ZOP}
+                      For Each g As Func(Of Double, Double, Double) In {Function(s, t) 2 * s + t - 3 * s * t, Function(s, t) s + 2 * t - 3 * s * t}
+                          Dim field As Func(Of Double, Double, Double, Double) = Function(x, y, z) If(cut Is f.XOP, g(y / 10, z / 10), If(cut Is f.YOP, g(x / 10, z / 10), g(x / 10, y / 10)))
+                          Press(f.Button3)
+                          Gridded(field, 2)
+                          f.StartT.Text = "1" : f.FaceNT.Text = "1"
+                          Press(f.Button6)
+                          cut.Checked = True
+                          f.DanmenT.Text = "5"
+                          contour = Lists(Saved(f.Button10), "point")(1)
+                          Assert.Equal(2 * 3, contour.Length)
+                          AssertOnLevel(contour, field, 1)
+                      Next
+                  Next
               End Sub)
     End Sub
 
@@ -245,6 +261,11 @@ Public Class VrmlTests
                   Assert.Equal(Enumerable.Range(0, 23).Select(Function(q) If(q >= 5 And q <= 9, 0.0, 1.0)), values(0))
                   Assert.Contains("cycleInterval", text)
                   Assert.Equal((2 / 4 + 5) * 2, Nums(Regex.Match(text, "cycleInterval([^\n]*)").Groups(1).Value)(0), 9)
+                  ' A step longer than twice the time a surface shows makes no key step.
+                  f.DtT.Text = "1" : f.EDtT.Text = "3"
+                  Press(f.Button14)
+                  Assert.Contains(Seen, Function(m) m.Contains("等値面動画設定を正しく行ってください。"))
+                  Assert.Equal(Cursors.Default, f.Cursor)
               End Sub)
     End Sub
 
