@@ -372,7 +372,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub GroupBox11_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GroupBox11.MouseMove
-        Dim gra As System.Drawing.Graphics = Me.GroupBox11.CreateGraphics
         If e.Y <= 180 Then
             Label13.Visible = True
             Label14.Visible = False
@@ -391,11 +390,9 @@ Partial Public Class Form1
             ' gives 90, left gives 0, and (77,328) gives 45.
             Label14.Text = "" & Int(Math.Acos((-75 * (e.Y - 275)) / (75 * ((e.X - 130) ^ 2 + (e.Y - 275) ^ 2) ^ 0.5)) * 180 / Math.PI - 90)
         End If
-        gra.Dispose()
     End Sub
 
     Private Sub GroupBox11_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles GroupBox11.Paint
-        Dim gra As System.Drawing.Graphics = Me.GroupBox11.CreateGraphics
         Dim myfont As New System.Drawing.Font("Times New Roman", 9.0F)
 
         ' The circle centre (85,85) and radius 35 must stay in line with the bearing formula in
@@ -448,7 +445,6 @@ Partial Public Class Form1
         e.Graphics.DrawLine(Pens.Black, 77, 328, 80, 318)
 
         myfont.Dispose()
-        gra.Dispose()
     End Sub
 
 
