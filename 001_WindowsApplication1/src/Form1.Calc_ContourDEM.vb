@@ -137,6 +137,10 @@ Partial Public Class Form1
                                 ' Num2 counts how many edges the level crosses. Points are added
                                 ' only when it is 2, 3 or 4.
                                 Num2 = F1 + F3 + F2 + F4
+                                ' A level through the bottom-right or top-right corner drops the point
+                                ' counted there, which leaves one segment.
+                                If Num2 = 3 And (D2 - Y(j)) = 0 Then F4 = 0 : Num2 = 2
+                                If Num2 = 3 And (D1 - X(i + 1)) = 0 Then F3 = 0 : Num2 = 2
                                 If Num2 = 2 Then
                                     If F1 = 1 Then ' F1の点はもてるか？
                                         PxL(k) = xc
@@ -196,44 +200,6 @@ Partial Public Class Form1
                                             k = k + 1
                                         End If
                                         If F2 = 1 And (F1 + F4) < 2 Then
-                                            PxL(k) = X(i)
-                                            PyL(k) = yc
-                                            PzL(k) = ((F2D(i, j + 1) - F2D(i, j)) * (yc - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i, j))
-                                            k = k + 1
-                                        End If
-                                        If F4 = 1 Then
-                                            PxL(k) = X(i + 1)
-                                            PyL(k) = D2
-                                            PzL(k) = ((F2D(i + 1, j + 1) - F2D(i + 1, j)) * (D2 - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i + 1, j))
-                                            k = k + 1
-                                        End If
-                                    ElseIf (D2 - Y(j)) = 0 Then
-                                        If F1 = 1 Then
-                                            PxL(k) = xc
-                                            PyL(k) = Y(j)
-                                            PzL(k) = ((F2D(i + 1, j) - F2D(i, j)) * (xc - X(i)) / (X(i + 1) - X(i)) + F2D(i, j))
-                                            k = k + 1
-                                        End If
-                                        If F3 = 1 Then
-                                            PxL(k) = D1
-                                            PyL(k) = Y(j + 1)
-                                            PzL(k) = ((F2D(i + 1, j + 1) - F2D(i, j + 1)) * (D1 - X(i)) / (X(i + 1) - X(i)) + F2D(i, j + 1))
-                                            k = k + 1
-                                        End If
-                                        If F2 = 1 Then
-                                            PxL(k) = X(i)
-                                            PyL(k) = yc
-                                            PzL(k) = ((F2D(i, j + 1) - F2D(i, j)) * (yc - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i, j))
-                                            k = k + 1
-                                        End If
-                                    ElseIf (D1 - X(i + 1)) = 0 Then
-                                        If F1 = 1 Then
-                                            PxL(k) = xc
-                                            PyL(k) = Y(j)
-                                            PzL(k) = ((F2D(i + 1, j) - F2D(i, j)) * (xc - X(i)) / (X(i + 1) - X(i)) + F2D(i, j))
-                                            k = k + 1
-                                        End If
-                                        If F2 = 1 Then
                                             PxL(k) = X(i)
                                             PyL(k) = yc
                                             PzL(k) = ((F2D(i, j + 1) - F2D(i, j)) * (yc - Y(j)) / (Y(j + 1) - Y(j)) + F2D(i, j))

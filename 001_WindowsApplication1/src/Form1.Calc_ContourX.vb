@@ -305,6 +305,10 @@ skip:
                                 If Z(j) <= ty2 And ty2 < Z(j + 1) Then B = B + 1
 
                                 pq = pq1 + A + pq2 + B
+                                ' A level through the bottom-right or top-right corner drops the point
+                                ' counted there, which leaves one segment.
+                                If pq = 3 And ty2 - Z(j) = 0 Then B = 0 : pq = 2
+                                If pq = 3 And tx2 - Y(i + 1) = 0 Then A = 0 : pq = 2
 
                                 If pq = 2 Then
                                     If pq1 = 1 Then
@@ -363,44 +367,6 @@ skip:
                                         If A = 1 Then
                                             PxL(Umax) = tx2
                                             PyL(Umax) = Z(j + 1)
-                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
-                                            Umax = Umax + 1
-                                        End If
-                                        If B = 1 Then
-                                            PxL(Umax) = Y(i + 1)
-                                            PyL(Umax) = ty2
-                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
-                                            Umax = Umax + 1
-                                        End If
-                                    ElseIf ty2 - Z(j) = 0 Then
-                                        If pq1 = 1 Then
-                                            PxL(Umax) = tx1
-                                            PyL(Umax) = Z(j)
-                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
-                                            Umax = Umax + 1
-                                        End If
-                                        If A = 1 Then
-                                            PxL(Umax) = tx2
-                                            PyL(Umax) = Z(j + 1)
-                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
-                                            Umax = Umax + 1
-                                        End If
-                                        If pq2 = 1 Then
-                                            PxL(Umax) = Y(i)
-                                            PyL(Umax) = ty1
-                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
-                                            Umax = Umax + 1
-                                        End If
-                                    ElseIf tx2 - Y(i + 1) = 0 Then
-                                        If pq1 = 1 Then
-                                            PxL(Umax) = tx1
-                                            PyL(Umax) = Z(j)
-                                            PzL(Umax) = Sta + CoDz * (Ptg - 1)
-                                            Umax = Umax + 1
-                                        End If
-                                        If pq2 = 1 Then
-                                            PxL(Umax) = Y(i)
-                                            PyL(Umax) = ty1
                                             PzL(Umax) = Sta + CoDz * (Ptg - 1)
                                             Umax = Umax + 1
                                         End If

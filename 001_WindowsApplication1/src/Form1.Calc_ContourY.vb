@@ -146,6 +146,10 @@ Partial Public Class Form1
                                 ' two points form one segment, emitted in the order bottom, top,
                                 ' left, right.
                                 RecordCount = w + tt + t + ww
+                                ' A level through the bottom-right or top-right corner drops the point
+                                ' counted there, which leaves one segment.
+                                If RecordCount = 3 And ttt - Z(j) = 0 Then ww = 0 : RecordCount = 2
+                                If RecordCount = 3 And rrr - X(i + 1) = 0 Then tt = 0 : RecordCount = 2
                                 If RecordCount = 2 Then
                                     If w = 1 Then
                                         PxL(CreatePointCount) = (r) : PyL(CreatePointCount) = Z(j) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
@@ -166,8 +170,7 @@ Partial Public Class Form1
                                 ElseIf RecordCount = 3 Then
                                     ' With 3 edges the level passes a corner, and the point counted
                                     ' there is dropped: the bottom one when r lies on the left
-                                    ' corner, the left one when rrr equals X(i), the right one when
-                                    ' ttt equals Z(j) and the top one when rrr equals X(i + 1).
+                                    ' corner, the left one when rrr equals X(i).
                                     If r - X(i) = 0 Then
                                         If tt = 1 Then
                                             PxL(CreatePointCount) = rrr : PyL(CreatePointCount) = Z(j + 1) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
@@ -188,32 +191,6 @@ Partial Public Class Form1
                                         End If
                                         If tt = 1 Then
                                             PxL(CreatePointCount) = rrr : PyL(CreatePointCount) = Z(j + 1) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
-                                            CreatePointCount = CreatePointCount + 1
-                                        End If
-                                        If ww = 1 Then
-                                            PxL(CreatePointCount) = X(i + 1) : PyL(CreatePointCount) = ttt : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
-                                            CreatePointCount = CreatePointCount + 1
-                                        End If
-                                    ElseIf ttt - Z(j) = 0 Then
-                                        If w = 1 Then
-                                            PxL(CreatePointCount) = (r) : PyL(CreatePointCount) = Z(j) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
-                                            CreatePointCount = CreatePointCount + 1
-                                        End If
-                                        If tt = 1 Then
-                                            PxL(CreatePointCount) = rrr : PyL(CreatePointCount) = Z(j + 1) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
-                                            CreatePointCount = CreatePointCount + 1
-                                        End If
-                                        If t = 1 Then
-                                            PxL(CreatePointCount) = X(i) : PyL(CreatePointCount) = rr : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
-                                            CreatePointCount = CreatePointCount + 1
-                                        End If
-                                    ElseIf rrr - X(i + 1) = 0 Then
-                                        If w = 1 Then
-                                            PxL(CreatePointCount) = (r) : PyL(CreatePointCount) = Z(j) : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
-                                            CreatePointCount = CreatePointCount + 1
-                                        End If
-                                        If t = 1 Then
-                                            PxL(CreatePointCount) = X(i) : PyL(CreatePointCount) = rr : PzL(CreatePointCount) = StartValue + CoDz * (k - 1)
                                             CreatePointCount = CreatePointCount + 1
                                         End If
                                         If ww = 1 Then

@@ -141,6 +141,10 @@ Partial Public Class Form1
                                 ' segment. Three mean the line passes a corner, and four mean a
                                 ' saddle cell.
                                 w = minY + minX + maxY + maxX
+                                ' A level through the top-left or bottom-right corner drops the point
+                                ' counted there, which leaves one segment.
+                                If w = 3 And P2y - Y(j + 1) = 0 Then maxY = 0 : w = 2
+                                If w = 3 And P1y - Y(j) = 0 Then maxX = 0 : w = 2
                                 If w = 2 Then
                                     If minY = 1 Then
                                         PxL(s) = P1x
@@ -186,44 +190,6 @@ Partial Public Class Form1
                                         If maxX = 1 Then
                                             PxL(s) = X(i + 1)
                                             PyL(s) = P1y
-                                            PzL(s) = StCoD + CoDz * (k - 1)
-                                            s = s + 1
-                                        End If
-                                    ElseIf P2y - Y(j + 1) = 0 Then
-                                        If minY = 1 Then
-                                            PxL(s) = P1x
-                                            PyL(s) = Y(j)
-                                            PzL(s) = StCoD + CoDz * (k - 1)
-                                            s = s + 1
-                                        End If
-                                        If minX = 1 Then
-                                            PxL(s) = P2x
-                                            PyL(s) = Y(j + 1)
-                                            PzL(s) = StCoD + CoDz * (k - 1)
-                                            s = s + 1
-                                        End If
-                                        If maxX = 1 Then
-                                            PxL(s) = X(i + 1)
-                                            PyL(s) = P1y
-                                            PzL(s) = StCoD + CoDz * (k - 1)
-                                            s = s + 1
-                                        End If
-                                    ElseIf P1y - Y(j) = 0 Then
-                                        If minY = 1 Then
-                                            PxL(s) = P1x
-                                            PyL(s) = Y(j)
-                                            PzL(s) = StCoD + CoDz * (k - 1)
-                                            s = s + 1
-                                        End If
-                                        If minX = 1 Then
-                                            PxL(s) = P2x
-                                            PyL(s) = Y(j + 1)
-                                            PzL(s) = StCoD + CoDz * (k - 1)
-                                            s = s + 1
-                                        End If
-                                        If maxY = 1 Then
-                                            PxL(s) = X(i)
-                                            PyL(s) = P2y
                                             PzL(s) = StCoD + CoDz * (k - 1)
                                             s = s + 1
                                         End If
