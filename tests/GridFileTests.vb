@@ -140,6 +140,19 @@ Public Class GridFileTests
                           Assert.Equal(Lists(shape, "coordIndex")(0).Count(Function(v) v = -1), Lists(shape, "colorIndex")(0).Count(Function(v) v = -1))
                       Next
                   Next
+                  ' A Z cut below the terrain leaves the terrain as it was for the next cut.
+                  f.DanmenCk.Checked = True
+                  For Each cut In {f.ZOP, f.XOP}
+                      cut.Checked = True
+                      f.DanmenT.Text = "3"
+                      Dim first = Saved(f.Button10)
+                      f.ZOP.Checked = True
+                      f.DanmenT.Text = "1"
+                      Saved(f.Button10)
+                      cut.Checked = True
+                      f.DanmenT.Text = "3"
+                      Assert.Equal(first, Saved(f.Button10))
+                  Next
               End Sub)
     End Sub
 End Class

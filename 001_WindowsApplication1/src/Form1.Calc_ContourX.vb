@@ -120,8 +120,8 @@ skip:
         If DEMCk.Checked = True Then
             For i = 1 To Nx
                 For j = 1 To Ny
-                    ' Ground above the plane keeps the plane value. This writes into the shared
-                    ' F2D array, so later uses see the lowered elevation.
+                    ' Ground above the plane keeps the plane value. This lowers the shared F2D to
+                    ' the plane for the drawing; Danmen restores it from F2D2 before the next cut.
                     If Val(DanmenT.Text) < F2D(i, j) Then
                         F2D(i, j) = Val(DanmenT.Text)
                     ElseIf Val(DanmenT.Text) >= F2D(i, j) Then

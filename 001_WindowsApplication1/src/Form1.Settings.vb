@@ -461,6 +461,8 @@ Partial Public Class Form1
         Inta = Val(IntervalT.Text)
         Sta = Val(StartT.Text)
         Ed = Val(EndL.Text)
+        ' Each cut starts from the stored terrain, which an earlier Z cut may have lowered.
+        If DEMCk.Checked = True Then F2D = F2D2.Clone()
 
         ' An empty section position is accepted only for a Z cut on DEM data, where the section
         ' follows the DEM surface instead of a plane.
