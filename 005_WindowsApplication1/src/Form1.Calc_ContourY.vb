@@ -12,11 +12,10 @@ Partial Public Class Form1
         Form2.ProgressBar1.Visible = True
         Dim k, m, n, s, t, v As Long
         Dim MinV, MaxV As Double
-        Dim lv, u, StartT, EndL As Long
+        Dim lv, u As Long, StartT, EndL As Double
         Dim pLx1, pLx2, pLy1, pLy2 As Double
         ' The local StartT shadows the text box of the same name, so Me. is needed to reach the
-        ' control. Because it is held as a Long, the start level is rounded to a whole number. Val
-        ' gives 0 for text that does not begin with a number.
+        ' control. Val gives 0 for text that does not begin with a number.
         StartT = Val(Me.StartT.Text)
         EndL = Val(Me.EndL.Text)
         u = 0
@@ -212,7 +211,7 @@ Partial Public Class Form1
         Form2.ProgressBar1.Visible = True
         Dim k, m, n, s, t, v As Long
         Dim MinV, MaxV As Double
-        Dim lv, u, StartT, EndL As Long
+        Dim lv, u As Long, StartT, EndL As Double
         Dim pLx1, pLx2, pLy1, pLy2 As Double
         StartT = Val(Me.StartT.Text)
         EndL = Val(Me.EndL.Text)
